@@ -44,7 +44,7 @@ Public NotInheritable Class CyretiaIO
 
     End Function
 
-    Public Sub Send(dados As Object())
+    Public Sub Send(ParamArray dados As Object())
 
         Dim mode As CyretiaIOMode = _mode
         Dim destino As String = If(mode = CyretiaIOMode.Client, _server, _client)
@@ -264,7 +264,7 @@ Public NotInheritable Class CyretiaIO
 
     End Sub
 
-    Public Function GetSyncResponse(dados As Object()) As String()
+    Public Function GetSyncResponse(ParamArray dados As Object()) As String()
 
         Send(dados)
         ' With forceSair, the first non-empty message ends the wait. DoLooping then calls

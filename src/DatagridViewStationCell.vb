@@ -61,7 +61,7 @@ Public Class DatagridViewStationCell
         ' Copies the raw number, not the formatted station text.
         Return Value.ToString()
     End Function
-    Protected Overrides Function GetFormattedValue(value As Object, rowIndex As Integer, ByRef cellStyle As DataGridViewCellStyle, valueTypeConverter As ComponentModel.TypeConverter, formattedValueTypeConverter As ComponentModel.TypeConverter, context As DataGridViewDataErrorContexts) As Object
+    Protected Overrides Function GetFormattedValue(value As Object, rowIndex As Integer, ByRef cellStyle As DataGridViewCellStyle, valueTypeConverter As System.ComponentModel.TypeConverter, formattedValueTypeConverter As System.ComponentModel.TypeConverter, context As DataGridViewDataErrorContexts) As Object
         Dim fv As Object
         ' Without an alignment id the cell shows the h("NoAlin") text instead of a station.
         If Not (Objectid.isNull()) Then

@@ -48,14 +48,14 @@ Public Class DimAlign
     ''' Bounds cover P1, P2 and both points at the full Dist offset.
     ''' </summary>
     Public Function MaxP() As Ponto2D Implements DesenhaSvg.MaxP
-        Dim pA As Ponto2D = Pa(1)
-        Dim pB As Ponto2D = Pb(1)
+        Dim pA As Ponto2D = Me.Pa(1)
+        Dim pB As Ponto2D = Me.Pb(1)
         Return New Ponto2D(Math.Max(Math.Max(pA.X, pB.X), Math.Max(P1.X, P2.X)), Math.Max(Math.Max(pA.Y, pB.Y), Math.Max(P1.Y, P2.Y)))
     End Function
 
     Public Function MinP() As Ponto2D Implements DesenhaSvg.MinP
-        Dim pA As Ponto2D = Pa(1)
-        Dim pB As Ponto2D = Pb(1)
+        Dim pA As Ponto2D = Me.Pa(1)
+        Dim pB As Ponto2D = Me.Pb(1)
         Return New Ponto2D(Math.Min(Math.Min(pA.X, pB.X), Math.Min(P1.X, P2.X)), Math.Min(Math.Min(pA.Y, pB.Y), Math.Min(P1.Y, P2.Y)))
     End Function
 

@@ -109,6 +109,7 @@ Public Module GERAL
     ''' Returns the key itself when the resource has no entry. A VB string comparison treats Nothing
     ''' as equal to "", so a missing resource takes this branch.
     ''' </summary>
+    <System.Runtime.CompilerServices.Extension>
     Function h(msg As String) As String
         Dim hm As String = My.Resources.MsgResources.ResourceManager.GetString(msg, New CultureInfo(LANG))
         If hm = "" Then

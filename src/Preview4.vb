@@ -15,6 +15,22 @@ Public Class Preview4
     Public Event PbMouseMove(sender As Object)
     Public Event PbMouseClick(sender As Object, e As MouseEventArgs)
 
+    Public Sub New()
+        InitializeComponent()
+        WebBrowser1.DocumentText = My.Resources.htmlsvg
+    End Sub
+
+    ''' <summary>
+    ''' The page's mouse events reach the handlers below once the document exists.
+    ''' </summary>
+    Private Sub WebBrowser1_DocumentCompleted() Handles WebBrowser1.DocumentCompleted
+        _htmlDoc = WebBrowser1.Document.DomDocument
+        AddHandler WebBrowser1.Document.MouseMove, AddressOf WebBrowser1_MouseMove
+        AddHandler WebBrowser1.Document.Click, AddressOf WebBrowser1_MouseClick
+        AddHandler WebBrowser1.Document.MouseUp, AddressOf WebBrowser1_MouseUp
+        AddHandler WebBrowser1.Document.MouseUp, AddressOf RaiseMouseUp
+    End Sub
+
     Public Property mouseWhell As Boolean
         Get
             ' Without a loaded document this reports True.
@@ -42,6 +58,25 @@ Public Class Preview4
 
         Return RegenNoZoom(showProgressBar)
 
+    End Function
+
+    ''' <summary>
+    ''' Redraws the page with StyleSheet and the markup of every valid item, offset by pMin, and
+    ''' keeps the current view. False when no page is loaded.
+    ''' </summary>
+    Function RegenNoZoom(Optional showProgressBar As Boolean = True) As Boolean
+        If WebBrowser1.Document Is Nothing Then Return False
+        Clear()
+        ProgressBar1.Maximum = Math.Max(1, Lista.Count)
+        ProgressBar1.Value = 0
+        ProgressBar1.Visible = showProgressBar
+        WebBrowser1.Document.InvokeScript("updateItem", New System.Object() {"previewStyle", "<style id='previewStyle'>" & StyleSheet & "</style>"})
+        For Each o In Lista
+            If o.Valido Then UpdateItem(o)
+            If showProgressBar Then ProgressBar1.Value += 1
+        Next
+        ProgressBar1.Visible = False
+        Return True
     End Function
 
     Private Function getMouseEvtArgs() As MouseEventArgs
@@ -144,8 +179,14 @@ Public Class Preview4
         WebBrowser1.Document.InvokeScript("clearSVG")
     End Sub
 
+    ''' <summary>
+    ''' The markup is built under "en", so its numbers are written with a "." whatever the culture.
+    ''' </summary>
     Function UpdateItem(o As DesenhaSvg) As Boolean
-        Return WebBrowser1.Document.InvokeScript("updateItem", New System.Object() {o.Id, o.Svg(pMin)})
+        If WebBrowser1.Document Is Nothing Then Return False
+        Using New MyCultureOverride("en")
+            Return WebBrowser1.Document.InvokeScript("updateItem", New System.Object() {o.Id, o.Svg(pMin)})
+        End Using
     End Function
 
 

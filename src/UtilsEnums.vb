@@ -52,7 +52,7 @@ Public Enum StationFormat
 End Enum
 
 Public Enum MapOrigin
-    Google
+    GoogleMaps
     Bing
 End Enum
 
