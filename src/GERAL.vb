@@ -155,7 +155,7 @@ Public Module GERAL
     End Sub
 
     Public Imgs As New System.Windows.Forms.ImageList
-    Public ReadOnly SERVER As String = "https://cyretia.example/"
+    Public ReadOnly SERVER As String = INIFILES.GPPS(GALRIVIO2INIFILE, "GERAL", "SERVER", "https://cyretia.example/")
 
     ''' <summary>
     ''' Opens HKCU\Cyretia for read-write on its subtree, creating it if needed; every call returns
