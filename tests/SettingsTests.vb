@@ -1,0 +1,15 @@
+<Assembly: CollectionBehavior(DisableTestParallelization:=True)>
+
+Public Class SettingsTests
+    <Fact>
+    Sub IniRoundTrip()
+        Dim ini = Path.GetTempFileName()
+        Assert.True(INIFILES.WPPS(ini, "A", "x", 1.5))
+        Assert.True(INIFILES.WPPS(ini, "B", "y", "texto"))
+        Assert.Equal(1.5, INIFILES.GPPS(ini, "A", "x", 0.0))
+        Assert.Equal("texto", INIFILES.GPPS(ini, "b", "Y", "d"))
+        Assert.Equal("d", INIFILES.GPPS(ini, "B", "z", "d"))
+        Assert.Equal({"x"}, INIFILES.IniGetKeys(ini, "A").ToArray())
+        Assert.Equal({"A", "B"}, INIFILES.GetIniSectionList(ini).Cast(Of String).ToArray())
+    End Sub
+End Class
