@@ -42,15 +42,17 @@ Public Class Curva2D
             ' Radius times length stays constant along a spiral. With Raio 200, R2 100 and
             ' Inicio.L 50: _L1 = 50/(2 - 1) = 50 and _L2 = 100, since 200*50 = 100*100. With R2
             ' infinite the spiral ends at zero curvature, so _L1 = Inicio.L and _L2 = 0. _inicio
-            ' is read here, so Inicio must be set before Final.
+            ' is read here, so Inicio must be set before Final. A spiral whose radius grows (Raio <
+            ' R2) runs toward the zero-curvature point: with Raio 100 and R2 200, _L1 = 100 and _L2
+            ' = 50.
             If Me.Tipo = TipoCurva.Espiral Then
                 _L1 = 0
                 _L2 = 0
                 If Double.IsInfinity(Me.R2) Then
                     _L1 = _inicio.L
                 Else
-                    _L1 = _inicio.L / ((Me.Raio / Me.R2) - 1)
-                    _L2 = _L1 + _inicio.L
+                    _L1 = _inicio.L / Math.Abs((Me.Raio / Me.R2) - 1)
+                    _L2 = _L1 + If(Me.Raio > Me.R2, 1, -1) * _inicio.L
                 End If
             End If
         End Set
@@ -413,16 +415,11 @@ Public Class Curva2D
                 ' Unit direction of the line, the same for every param.
                 Return (Me.Final - Me.Inicio) / Me.Length
             Case TipoCurva.Arco
-                Dim P0 As Ponto2D = GetPointAtParam(param)
                 Dim ang As Double = Me.Centro.AngleTo(GetPointAtParam(param))
                 Dim deltaAngle As Double = Math.PI
-                Dim polyTemp As New PolyVertice
-                polyTemp.Add(Me.Inicio)
-                polyTemp.Add(P0)
-                polyTemp.Add(Me.Final)
-                ' The tangent is the radius direction turned a quarter turn. The sense comes from
-                ' the orientation of Inicio, the point and Final.
-                Dim dAngle As Double = ang + deltaAngle / If(polyTemp.SentidoHorario, -2, 2)
+                ' The tangent is the radius direction turned a quarter turn, in the arc's own
+                ' sense, as GetPointAtParam turns.
+                Dim dAngle As Double = ang + deltaAngle / If(Me.ClockWise, -2, 2)
                 Return New Ponto2D(Math.Cos(dAngle), Math.Sin(dAngle))
             Case Else
                 Return CalcPtOrDeriv(param, False)
@@ -663,7 +660,8 @@ Public Class Curva2D
                                 If Equal(dy2, 0.0, PRECISAO) Then
                                     'coincidindo y
                                     aa.Add(New Ponto2D(Me.Final.X, c2.Final.Y))
-                                Else
+                                ElseIf Not Equal(dx2, 0.0, PRECISAO) Then
+                                    ' Two vertical lines never cross at one point.
                                     aa.Add(New Ponto2D(Me.Final.X, (dy2 / dx2 * (Me.Inicio.X - c2.Inicio.X) + c2.Inicio.Y)))
                                 End If
 

@@ -121,7 +121,7 @@ Public Class DataGridView2
             Dim customAttributesTypeConverter As TypeConverter = Nothing
             Try
                 '#####################TYPE CONVERTER CUSTOM CLASS ############
-                customAttributesTypeConverter = CType(propInfo.GetCustomAttributes(GetType(TypeConverter), True)(0), TypeConverter)
+                customAttributesTypeConverter = CType(Activator.CreateInstance(Type.GetType(CType(propInfo.GetCustomAttributes(GetType(TypeConverterAttribute), True)(0), TypeConverterAttribute).ConverterTypeName)), TypeConverter)
             Catch
             End Try
 
@@ -201,7 +201,7 @@ Public Class DataGridView2
                     ' Values are placed left to right in display order, starting at the current
                     ' cell's column.
                     For CC As Integer = 0 To cellsClipboard.Count - 1 '' PARA CADA ITEM DO ARRAY.
-                        If countColumn + CC > Me.ColumnCount - 1 Then Exit For
+                        If countColumn + CC > colsSorted.Count - 1 Then Exit For
                         SetValue(Me.Item(colsSorted(countColumn + CC).Index, countRow + CR), cellsClipboard(CC).Trim)
                     Next
                 Next

@@ -67,7 +67,10 @@ Public Class DistEditorControl
     End Sub
 
     Private Sub btGetValor_Click(sender As Object, e As EventArgs) Handles btGetValor.Click
-        Helper.GetDistance(EditingControlFormattedValue)
+        ' An empty or unreadable text picks from 0.
+        Dim valor As Double = If(IsNumeric(EditingControlFormattedValue), CDbl(EditingControlFormattedValue), 0)
+        Helper.GetDistance(valor)
+        EditingControlFormattedValue = valor
         ' Ends the edit right after the pick, so the cell leaves edit mode.
         EditingControlDataGridView.EndEdit()
     End Sub

@@ -36,7 +36,7 @@ Public Class PolyVertice
         If SentidoHorario() Then
             dfAng = Math.PI - (a1 - a2)
         Else
-            dfAng = Math.PI - (a1 - a2)
+            dfAng = Math.PI + (a1 - a2)
         End If
 
         dfAng = dfAng * 180 / Math.PI
@@ -274,14 +274,13 @@ Public Class PolyVertice
             _centroide += New Ponto2D(x1 + x2, y1 + y2) * s
         Next
         _area *= 0.5
-        _centroide /= (6 * _area)
+        ' The first moment of the straight-edge polygon (centroid × area), taken without dividing
+        ' by the area, which is zero when only arcs enclose the shape. Arc segment moments are
+        ' added to it before the division by the total area.
+        _centroide /= 6 * If(_area < 0, -1, 1)
 
         _sentido = _area < 0
         _area = Math.Abs(_area)
-
-        ' Turns the polygon centroid back into a first moment (centroid × area). Arc segment
-        ' moments can then be added before the division by the total area.
-        _centroide *= _area
         For i = 0 To Count - 1
             If Me(i).Tipo <> TipoCurva.Reta Then
                 Dim b = Me(i).Bulge

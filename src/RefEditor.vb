@@ -14,7 +14,10 @@ Public NotInheritable Class RefEditor
     ''' Clamped to the nuFuso range of 1 to 60.
     ''' </summary>
     Public Shared Property Fuso As Integer = Math.Min(60, Math.Max(1, GERAL.GetCyretiaConfig("GERAL", "FUSO", 22)))
-    Public Shared Property Referencial As New Referencial2(GERAL.GetCyretiaConfig("GERAL", "REFERENCIAL", "0"))
+    ''' <summary>
+    ''' Id "0" is WGS84, which the settings never store.
+    ''' </summary>
+    Public Shared Property Referencial As Referencial2 = LoadReferencial()
     Public Shared Property Transforma As New Transforma
     Public Shared Property ApplyTrans As Boolean = GERAL.GetCyretiaConfig("GERAL", "TRANSFORMA", False)
 
@@ -43,11 +46,16 @@ Public NotInheritable Class RefEditor
     Public Shared Sub LoadParams()
         Hemisferio = Math.Min(1, Math.Max(0, GERAL.GetCyretiaConfig("GERAL", "HEMISFERIO", cyretia.Utils5.Hemisferio.Sul)))
         Fuso = Math.Min(60, Math.Max(1, GERAL.GetCyretiaConfig("GERAL", "FUSO", 22)))
-        Referencial = New Referencial2(GERAL.GetCyretiaConfig("GERAL", "REFERENCIAL", "0"))
+        Referencial = LoadReferencial()
         ApplyTrans = GERAL.GetCyretiaConfig("GERAL", "TRANSFORMA", False)
         Transforma = New Transforma()
 
     End Sub
+
+    Private Shared Function LoadReferencial() As Referencial2
+        Dim id As String = GERAL.GetCyretiaConfig("GERAL", "REFERENCIAL", "0")
+        Return If(id = "0", Referencial2.WGS84, New Referencial2(id))
+    End Function
 
     Public Shared Sub AtualizaRefButton(bt As ToolStripButton)
         ' Reloads from the configuration, so the button reflects only what OK saved. Unsaved

@@ -94,7 +94,9 @@ Public Class StationEditorControl
     Private Sub btGetValor_Click(sender As Object, e As EventArgs) Handles btGetValor.Click
         Dim f = EditingControlDataGridView.FindForm
         f.Visible = False
-        Helper.GetStation(Objectid, EditingControlFormattedValue)
+        Dim valor As Double = If(IsNumeric(EditingControlFormattedValue), CDbl(EditingControlFormattedValue), 0)
+        Helper.GetStation(Objectid, valor)
+        EditingControlFormattedValue = valor
         EditingControlDataGridView.EndEdit()
         f.Visible = True
     End Sub

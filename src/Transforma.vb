@@ -109,7 +109,7 @@ Public NotInheritable Class Transforma
             ' Central meridian of the zone in degrees, for example zone 23 gives 23*6-183 =
             ' -45°.
             Dim longRadMedioR As Double = (RefEditor.Fuso * 6 - 183) * g2r
-            Dim latRadMedioRM As Double = If(latRad < 0, -1, 1) * (Math.Truncate(Math.Abs(latRad) / 8) * 8 + 4) * g2r
+            Dim latRadMedioRM As Double = If(latRad < 0, -1, 1) * (Math.Truncate(Math.Abs(LLref.Lat) / 8) * 8 + 4) * g2r
             Dim RESULT As Double
             RESULT = fe / Math.Pow((1 - Math.Pow(Math.Cos(latRadMedioRM) * Math.Sin(longRadMedioR - longRad), 2)), 0.5)
             Return RESULT

@@ -349,9 +349,10 @@ Public Class TreeCell2
                 Exit Sub
             End If
             Dim i = Image
-            If i IsNot Nothing Then st += i.Width + 10
+            ' The same offsets as Paint: the image 6 px past the expander, the box 6 px past that.
+            If i IsNot Nothing Then st += i.Width + 6
             Dim chk = TreeGridView.CheckBoxes Or CheckBoxes
-            If e.X > st + w And e.X < st + w + My.Resources.checked.Width And chk Then
+            If e.X > st + w + 6 And e.X < st + w + 6 + My.Resources.checked.Width And chk Then
                 Checked = Not Checked
             End If
         End If

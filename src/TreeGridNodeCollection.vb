@@ -127,6 +127,7 @@ Public Class TreeGridNodeCollection
         Return _Col.Contains(item)
     End Function
     Public Sub CopyTo(array() As TreeCell2, arrayIndex As Integer) Implements ICollection(Of TreeCell2).CopyTo
+        _Col.CopyTo(array, arrayIndex)
     End Sub
     Public ReadOnly Property Count As Integer Implements ICollection(Of TreeCell2).Count
         Get

@@ -169,8 +169,7 @@ Public Class TreeGridView
     End Event
 
     ''' <summary>
-    ''' Evt.BeforeCheck has no case here, so BeforeCheck is not raised through this method. Unlisted
-    ''' values do nothing.
+    ''' Raises the event that e names. Unlisted values do nothing.
     ''' </summary>
     Public Sub doEvents(ByVal cell As TreeCell2, ByVal e As Evt)
         Select Case e
@@ -184,6 +183,8 @@ Public Class TreeGridView
                 RaiseEvent BeforeCollapse(cell)
             Case Evt.BeforeExpand
                 RaiseEvent BeforeExpand(cell)
+            Case Evt.BeforeCheck
+                RaiseEvent BeforeCheck(cell)
         End Select
     End Sub
 #End Region

@@ -41,9 +41,11 @@ Public NotInheritable Class UTM
         Set(value As Double)
             ' Values outside this range are ignored without error.
             If value <= 85.05112878 And value >= -85.05112878 Then
-                ' The hemisphere is set on RefEditor before converting.
+                ' The longitude is read in the old hemisphere, then the new one is set on
+                ' RefEditor before converting.
+                Dim lngAtual As Double = Lng
                 RefEditor.Hemisferio = If(value < 0, Hemisferio.Sul, Hemisferio.Norte)
-                _pt = New LatLon(value, Lng).UTM
+                _pt = New LatLon(value, lngAtual).UTM
             End If
         End Set
     End Property

@@ -10,7 +10,7 @@ Public Class ArrayGen(Of t As Class)
         If Me.Count = 0 Then Return Nothing
 
         pop = Me.Last()
-        Me.Remove(pop)
+        Me.RemoveAt(Me.Count - 1)
 
     End Function
 
