@@ -1,0 +1,110 @@
+Imports System.ComponentModel
+Imports System.Reflection
+
+''' <summary>A plug-in's side of the picks: the helper a caller subclasses.</summary>
+Friend Class HelperDeTeste
+    Inherits CyreTiaHelper
+    Public Valor As Double = 12.5
+    Public Overrides Sub GetDistance(ByRef valor As Double)
+        valor += Me.Valor
+    End Sub
+    Public Overrides Function PickPoint(ByRef valor As Ponto2D) As Boolean
+        Return False
+    End Function
+    Public Overrides Sub PickAngle(ByRef valor As Double)
+    End Sub
+    Public Overrides Sub GetStation(AlignId As galrivioObjectId, ByRef sta As Double)
+        sta += Valor
+    End Sub
+    Public Overrides Function PickObject(objtipo As ObjTipo, multi As Boolean, ByRef valor As Object) As DialogResult
+        Return DialogResult.Cancel
+    End Function
+    Public Overrides Function GetNameOfObject(oid As Object) As String
+        Return If(oid Is Nothing, "", oid.ToString())
+    End Function
+    Public Overrides Function GetDescrOfObject(oid As Object) As String
+        Return ""
+    End Function
+    Public Overrides Function ConvertStationWithEquation(oid As galrivioObjectId, sta As Double, precisao As Integer, formato As StationFormat, caracDecimal As CaractereSeparador, carcEstaca As CarctereEstaca) As String
+        Return "E" & sta
+    End Function
+End Class
+
+''' <summary>DataGridView2's paste and delete, the station cell's copy and the pick buttons.</summary>
+Public Class GridTests
+    Implements IDisposable
+
+    Private ReadOnly _form As New Form
+    Private ReadOnly _grid As New DataGridView2 With {.Dock = DockStyle.Fill}
+
+    Public Sub New()
+        _form.Controls.Add(_grid)
+        _form.Show()
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        _form.Close()
+        _form.Dispose()
+    End Sub
+
+    Private Function Cola(texto As String) As Boolean
+        Clipboard.SetText(texto)
+        Return _grid.ProcessaOnKeyDown(New KeyEventArgs(Keys.Control Or Keys.V))
+    End Function
+
+    <Fact>
+    Sub PasteSkipsHiddenColumns()
+        For Each nome In {"c0", "c1", "c2", "c3"}
+            _grid.Columns.Add(nome, nome)
+        Next
+        _grid.Columns("c1").Visible = False
+        _grid.Rows.Add(2)
+        _grid.CurrentCell = _grid(0, 0)
+        Assert.True(Cola("a" & vbTab & "b" & vbTab & "c" & vbCrLf & "d"))
+        Assert.Equal({"a", Nothing, "b", "c"}, Enumerable.Range(0, 4).Select(Function(i) _grid(i, 0).Value).ToArray())
+        Assert.Equal("d", _grid(0, 1).Value)
+        _grid(3, 0).Selected = True
+        Assert.True(_grid.ProcessaOnKeyDown(New KeyEventArgs(Keys.Delete)))
+        Assert.Null(_grid(3, 0).Value)
+    End Sub
+
+    <Fact>
+    Sub PasteUsesThePropertysTypeConverter()
+        Dim lista As New BindingList(Of Referencial2) From {New Referencial2 With {.Nome = "SAD69"}}
+        _grid.DataSource = lista
+        _grid.CurrentCell = _grid(_grid.Columns.Cast(Of DataGridViewColumn).First(Function(c) c.DataPropertyName = "SemiEixoMaior").Index, 0)
+        Assert.True(Cola("6.378.160,000"))
+        Assert.Equal(6378160, lista(0).SemiEixoMaior)
+    End Sub
+
+    <Fact>
+    Sub StationCellCopiesItsNumberBetweenSeparators()
+        _grid.Columns.Add(New DatagridViewStationColumn With {.Name = "estaca", .Helper = New HelperDeTeste})
+        _grid.Columns.Add("texto", "texto")
+        _grid.Rows.Add(123.5, "x")
+        _grid.Rows.Add(Nothing, "y")
+        _grid.SelectAll()
+        Using New MyCultureOverride("en")
+            Assert.Equal("123.5" & vbTab & "x" & Environment.NewLine & vbTab & "y", _grid.GetClipboardContent().GetText().TrimEnd())
+        End Using
+    End Sub
+
+    Private Shared Sub Clica(editor As Control)
+        editor.GetType().GetMethod("btGetValor_Click", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(editor, {Nothing, EventArgs.Empty})
+    End Sub
+
+    <Fact>
+    Sub PickButtonsFillAnEmptyCell()
+        _grid.Columns.Add("c0", "c0")
+        _grid.Rows.Add(1)
+        _grid.CurrentCell = _grid(0, 0)
+        Dim dist As New DistEditorControl With {.Helper = New HelperDeTeste, .EditingControlDataGridView = _grid, .EditingControlFormattedValue = ""}
+        Clica(dist)
+        Assert.Equal(12.5, CDbl(dist.EditingControlFormattedValue))
+        Dim estaca As New StationEditorControl With {.Helper = New HelperDeTeste, .EditingControlDataGridView = _grid, .EditingControlFormattedValue = CStr(100.0)}
+        Clica(estaca)
+        Assert.Equal(112.5, CDbl(estaca.EditingControlFormattedValue))
+        Assert.True(_form.Visible)
+    End Sub
+
+End Class
