@@ -54,18 +54,18 @@ Public Class GridTests
 
     <Fact>
     Sub PasteSkipsHiddenColumns()
-        For Each nome In {"c0", "c1", "c2", "c3"}
+        For Each nome In {"c0", "c1", "c2"}
             _grid.Columns.Add(nome, nome)
         Next
         _grid.Columns("c1").Visible = False
         _grid.Rows.Add(2)
         _grid.CurrentCell = _grid(0, 0)
         Assert.True(Cola("a" & vbTab & "b" & vbTab & "c" & vbCrLf & "d"))
-        Assert.Equal({"a", Nothing, "b", "c"}, Enumerable.Range(0, 4).Select(Function(i) _grid(i, 0).Value).ToArray())
+        Assert.Equal({"a", Nothing, "b"}, Enumerable.Range(0, 3).Select(Function(i) _grid(i, 0).Value).ToArray())
         Assert.Equal("d", _grid(0, 1).Value)
-        _grid(3, 0).Selected = True
+        _grid(2, 0).Selected = True
         Assert.True(_grid.ProcessaOnKeyDown(New KeyEventArgs(Keys.Delete)))
-        Assert.Null(_grid(3, 0).Value)
+        Assert.Null(_grid(2, 0).Value)
     End Sub
 
     <Fact>

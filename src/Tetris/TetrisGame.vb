@@ -48,7 +48,12 @@ Public Class TetrisGame
         Next
         AddHandler _timer.Tick, Sub() Desce()
         NovaPeca()
-        _timer.Start()
+    End Sub
+
+    ''' <summary>Pieces start to fall once the board is on screen.</summary>
+    Protected Overrides Sub OnShown(e As EventArgs)
+        MyBase.OnShown(e)
+        If Not Fim Then _timer.Start()
     End Sub
 
     Friend Function Celula(linha As Integer, coluna As Integer) As Tetris.TetrisCell
