@@ -39,7 +39,9 @@ Public Class TetrisGame
         ClientSize = New Size(Colunas * Lado, Linhas * Lado)
         For r = 0 To Linhas - 1
             For c = 0 To Colunas - 1
-                Dim cel As New Tetris.TetrisCell With {.Row = r, .Column = c, .Style = BorderStyle.FixedSingle,
+                ' Cells keep Style None: Mono repaints a label through Refresh when its border
+                ' changes, and TetrisCell.Refresh would redraw the falling piece from IsEmpty.
+                Dim cel As New Tetris.TetrisCell With {.Row = r, .Column = c,
                     .Bounds = New Rectangle(c * Lado, r * Lado, Lado, Lado)}
                 Controls.Add(cel)
                 cel.Highlighted = False
