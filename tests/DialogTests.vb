@@ -190,8 +190,11 @@ Public Class DialogTests
         Dim exe = GetType(GERAL).Assembly.Location
         Responde("key Escape")
         Assert.Equal({CyretiaIO.Cancel}, CyretiaIO.GetNewClient(exe).GetSyncResponse("refereceeditor", "pt-BR"))
+        Assert.Equal("", GERAL.GetCyretiaConfig("GERAL", "REFLOCALX", ""))
         Responde("mousemove --window %1 735 497 click 1")
         Assert.Equal({CyretiaIO.Ok}, CyretiaIO.GetNewClient(exe).GetSyncResponse("refereceeditor", "pt-BR"))
+        ' The helper saved its settings on OK, and this process reads them.
+        Assert.Equal(227159.83, GERAL.GetCyretiaConfig("GERAL", "REFLOCALX", 0.0))
     End Sub
 
     ''' <summary>Acts on the helper's RefEditor window; a helper left open after 60 s is ended.</summary>
