@@ -12,7 +12,6 @@ Namespace Global.Microsoft.Win32
     End Class
 
     Public NotInheritable Class RegistryKey
-        Implements IDisposable
 
         Private ReadOnly _pasta As String
 
@@ -90,9 +89,6 @@ Namespace Global.Microsoft.Win32
                 Return GetValueNames().Length
             End Get
         End Property
-
-        Public Sub Dispose() Implements IDisposable.Dispose
-        End Sub
     End Class
 
 End Namespace

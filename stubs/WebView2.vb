@@ -23,11 +23,6 @@ Namespace Global.Microsoft.Web.WebView2.Core
 
     Public NotInheritable Class CoreWebView2NavigationCompletedEventArgs
         Inherits EventArgs
-        Public ReadOnly Property IsSuccess As Boolean
-
-        Friend Sub New(isSuccess As Boolean)
-            Me.IsSuccess = isSuccess
-        End Sub
     End Class
 
     Public NotInheritable Class CoreWebView2WebMessageReceivedEventArgs
@@ -49,21 +44,19 @@ Namespace Global.Microsoft.Web.WebView2.Core
         Public Event WebMessageReceived As EventHandler(Of CoreWebView2WebMessageReceivedEventArgs)
 
         Public Sub Navigate(uri As String)
-            Dim ok = True
             Try
                 Using client As New WebClient()
                     Page = client.DownloadString(uri)
                 End Using
             Catch
                 Page = ""
-                ok = False
             End Try
-            Completed(ok)
+            Completed()
         End Sub
 
         Public Sub NavigateToString(htmlContent As String)
             Page = htmlContent
-            Completed(True)
+            Completed()
         End Sub
 
         ''' <summary>No script runs here, so the page never sees the message.</summary>
@@ -71,8 +64,8 @@ Namespace Global.Microsoft.Web.WebView2.Core
         End Sub
 
         ''' <summary>Raised later on the UI thread, as the real control does.</summary>
-        Private Sub Completed(ok As Boolean)
-            Dim args As New CoreWebView2NavigationCompletedEventArgs(ok)
+        Private Sub Completed()
+            Dim args As New CoreWebView2NavigationCompletedEventArgs()
             Dim contexto = SynchronizationContext.Current
             If contexto Is Nothing Then
                 RaiseEvent NavigationCompleted(Me, args)
