@@ -404,8 +404,9 @@ Public Class Curva2D
             Dim angC As Double = lt / (2 * rt)
             Dim D As Ponto2D = C + New Ponto2D(Math.Cos(angC), sn * (Math.Sin(angC)))
             D = D.Desloca(B, Me.Inicio).Rotaciona(Me.Inicio, ang)
-            ' Returns a vector, not a point: the unit tangent after the same placement.
-            Return (D - ptRot)
+            ' Returns a vector, not a point: the unit tangent after the same placement. When the
+            ' radius grows, lt runs down as param runs up, so the tangent is turned round.
+            Return (D - ptRot) * If(Me.Raio > Me.R2, 1, -1)
         End If
     End Function
 
@@ -460,9 +461,9 @@ Public Class Curva2D
     End Function
 
     Function GetParamAtPoint(pt As Ponto2D) As Double
-        ' Projects pt onto the curve first, so a point off the curve gets its nearest point's
-        ' parameter.
-        pt = GetClosestPointTo(pt)
+        ' Projects pt onto a line or arc first, so a point off the curve gets its nearest point's
+        ' parameter. A spiral's branch below narrows in on the nearest point itself.
+        If Me.Tipo <> TipoCurva.Espiral Then pt = GetClosestPointTo(pt)
         If pt.Equal(Me.Inicio) Then
             Return 0
         ElseIf pt.Equal(Me.Final) Then

@@ -605,7 +605,7 @@ Public Module GERAL
         ' empty after the replacements and Trim gets "_nenhum".
         If nome = Nothing Then Return ""
         ' "*><\/:;\",|=`?"
-        nome = nome.Replace("*", "_asterisco_").Replace(">", "_maior_").Replace("<", "_menor_").Replace("/", "_barra_").Replace("\", "_barrainv_").Replace(Chr(34), "_aspadupla_").Replace(":", "_doispt_").Replace(";", "_ptvirg_").Replace("|", "_pipe_").Replace("=", "_igual_").Replace("`", "_acento_").Replace("#", "_cerquilha_").Replace(",", "_virgula_").Replace("?", "_interroga_").Replace(vbLf, "_quebralinha_").Replace(vbNewLine, "_quebralinha_").Trim
+        nome = nome.Replace("*", "_asterisco_").Replace(">", "_maior_").Replace("<", "_menor_").Replace("/", "_barra_").Replace("\", "_barrainv_").Replace(Chr(34), "_aspadupla_").Replace(":", "_doispt_").Replace(";", "_ptvirg_").Replace("|", "_pipe_").Replace("=", "_igual_").Replace("`", "_acento_").Replace("#", "_cerquilha_").Replace(",", "_virgula_").Replace("?", "_interroga_").Replace(vbNewLine, "_quebralinha_").Replace(vbLf, "_quebralinha_").Trim
         If nome = "" Then
             Return "_nenhum"
         ElseIf nome.Count > 118 Then

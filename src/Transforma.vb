@@ -129,11 +129,11 @@ Public NotInheritable Class Transforma
                 Return _ang
             End If
 
-            ' The angle between the Ref→Rot vectors in both grids. Acos returns only 0..π,
-            ' with no sign. Coincident Ref and Rot points give NaN.
+            ' The angle from the local Ref→Rot vector to the UTM one. Acos gives its size and
+            ' the cross product its sign. Coincident Ref and Rot points give NaN.
             Dim vetGeo = RotUtm - RefUtm
             Dim vetLoc = RotLocal - RefLocal
-            Return Math.Acos(vetGeo.ProdInterno(vetLoc) / (vetGeo.Norma * vetLoc.Norma))
+            Return If(vetLoc.X * vetGeo.Y < vetLoc.Y * vetGeo.X, -1, 1) * Math.Acos(vetGeo.ProdInterno(vetLoc) / (vetGeo.Norma * vetLoc.Norma))
         End Get
     End Property
 End Class

@@ -44,6 +44,26 @@ Public Class GeometryTests
         Assert.Equal(1000, volta.Y, 6)
     End Sub
 
+    <Theory>
+    <InlineData(-10)>
+    <InlineData(10)>
+    Sub LocalGridAngleFromThePointPairsKeepsItsSign(graus As Double)
+        Zona(23, Hemisferio.Sul)
+        GERAL.SetCyretiaConfig("GERAL", "USEROT", False)
+        Try
+            Dim refUtm As New Ponto2D(333287.9151, 7394588.3186)
+            Dim rotUtm = refUtm.Polar(graus * Math.PI / 180, 100)
+            Dim t As New Transforma With {.RefLocal = New XY(1000, 1000), .RotLocal = New XY(1100, 1000),
+                                          .RefUtm = New UTM(refUtm.X, refUtm.Y), .RotUtm = New UTM(rotUtm.X, rotUtm.Y)}
+            Dim p = t.Local2Utm(t.RotLocal) - refUtm
+            Dim rumo = rotUtm - refUtm
+            Assert.Equal(0, p.X * rumo.Y - p.Y * rumo.X, 6)
+            Assert.True(p.ProdInterno(rumo) > 0)
+        Finally
+            GERAL.SetCyretiaConfig("GERAL", "USEROT", True)
+        End Try
+    End Sub
+
     <Fact>
     Sub ScaleFactorUsesTheLatitudeBandInDegrees()
         Zona(23, Hemisferio.Sul)
@@ -102,6 +122,39 @@ Public Class GeometryTests
         Dim espiral As New Curva2D(New Ponto2D(10, 20, 100, 200, 50), New Ponto2D(60, 20))
         Assert.Equal(50, espiral.Length, 8)
         Assert.True(espiral.GetPointAtParam(0).Equal(New Ponto2D(10, 20)))
+    End Sub
+
+    ''' <summary>A spiral from r1 to r2 over 50, with Final put where the curve ends.</summary>
+    Private Shared Function Espiral(r1 As Double, r2 As Double) As Curva2D
+        Dim c As New Curva2D(New Ponto2D(10, 20, r1, r2, 50), New Ponto2D(60, 20))
+        c.Final = c.GetPointAtParam(1)
+        Return c
+    End Function
+
+    <Theory>
+    <InlineData(200, 100)>
+    <InlineData(-100, 200)>
+    Sub PointBesideASpiralProjectsOntoItAndALineCrossesIt(r1 As Double, r2 As Double)
+        Dim c = Espiral(r1, r2)
+        Dim p = c.GetPointAtParam(0.4371234)
+        Dim normal = (c.GetPointAtParam(0.4381234) - c.GetPointAtParam(0.4361234)).Perpendicular
+        Dim perto = c.GetClosestPointTo(p + normal * 2)
+        Assert.True(perto.DistanceTo(p) < 0.000001)
+        Assert.True(c.isOver(perto))
+        Assert.True(c.GetPointAtParam(c.GetParamAtPoint(perto)).Equal(perto))
+        Dim cruza = c.Cruza(New Curva2D(p + normal * 2, p - normal * 2))
+        Assert.Single(cruza)
+        Assert.True(cruza(0).DistanceTo(p) < 0.000001)
+    End Sub
+
+    <Theory>
+    <InlineData(-200, 100)>
+    <InlineData(100, 200)>
+    <InlineData(100, Double.PositiveInfinity)>
+    Sub SpiralTangentPointsFromInicioToFinal(r1 As Double, r2 As Double)
+        Dim c = Espiral(r1, r2)
+        Dim rumo = c.GetPointAtParam(0.501) - c.GetPointAtParam(0.5)
+        Assert.True(c.GetFirstDerivAt(0.5).ProdInterno(rumo / rumo.Norma) > 0.999)
     End Sub
 
     <Fact>

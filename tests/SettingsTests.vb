@@ -12,4 +12,9 @@ Public Class SettingsTests
         Assert.Equal({"x"}, INIFILES.IniGetKeys(ini, "A").ToArray())
         Assert.Equal({"A", "B"}, INIFILES.GetIniSectionList(ini).Cast(Of String).ToArray())
     End Sub
+
+    <Fact>
+    Sub NameKeepsNoLineBreak()
+        Assert.Equal("linha1_quebralinha_linha2", GERAL.ValidaNome("linha1" & vbCrLf & "linha2"))
+    End Sub
 End Class
