@@ -178,10 +178,9 @@ Public Class DataGridView2
                 Dim countColumn As Integer = colsSorted.IndexOf(Me.CurrentCell.OwningColumn)
 
                 ' Split on CR only. The LF that follows stays at the start of the next row and is
-                ' removed by Trim. The outer Trim drops the trailing line break, so no empty last
-                ' row is pasted. Trim also removes empty leading or trailing cells, shifting the
-                ' rest.
-                Dim rowsClipboard As String() = str.Trim.Split(vbCr)
+                ' trimmed off. The outer trim drops the trailing line break, so no empty last row
+                ' is pasted. Only line breaks are trimmed, so an empty first cell keeps its place.
+                Dim rowsClipboard As String() = str.Trim(ControlChars.Cr, ControlChars.Lf).Split(vbCr)
                 ' Example: current row 8, three pasted rows, RowCount 10. The loop runs for i = 0
                 ' to 1 and adds two rows. AddNew is late-bound, so a DataSource without it ends
                 ' the paste with False.
@@ -193,7 +192,7 @@ Public Class DataGridView2
                 End If '' GARANTE QUE EXISTIRÃO LINHAS NOVAS (PARA EVITAR O ERRO DE 'CELLTOVALIDATE' QUE OCORRE ASSIM)
 
                 For CR As Integer = 0 To rowsClipboard.Count - 1  '' PARA CADA ITEM DO ARRAY.
-                    Dim cellsClipboard As String() = rowsClipboard(CR).Trim.Split(vbTab) '' CRIA UM ARRAY COM AS CELLS(items) COM BASE NO SEPARADOR ($TAB), ONDE CADA LINHA É UMA LINHA DO DGV3
+                    Dim cellsClipboard As String() = rowsClipboard(CR).Trim(ControlChars.Cr, ControlChars.Lf).Split(vbTab) '' CRIA UM ARRAY COM AS CELLS(items) COM BASE NO SEPARADOR ($TAB), ONDE CADA LINHA É UMA LINHA DO DGV3
 
                     ' Rows past the end of the grid are dropped.
                     If countRow + CR > Me.RowCount - 1 Then Exit For

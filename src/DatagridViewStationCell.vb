@@ -59,9 +59,10 @@ Public Class DatagridViewStationCell
 
     Protected Overrides Function GetClipboardContent(rowIndex As Integer, firstCell As Boolean, lastCell As Boolean, inFirstRow As Boolean, inLastRow As Boolean, format As String) As Object
         ' Copies the raw number, not the formatted station text, followed by the separator the
-        ' base class puts after text: a tab or comma between cells, a line break after a row.
+        ' base class puts after text: a tab or comma between cells, a line break after a row. A
+        ' cell of the range that is not selected gives only the separator, as in the base class.
         If format <> DataFormats.Text AndAlso format <> DataFormats.UnicodeText AndAlso format <> DataFormats.CommaSeparatedValue Then Return MyBase.GetClipboardContent(rowIndex, firstCell, lastCell, inFirstRow, inLastRow, format)
-        Return If(Value, "").ToString() & If(Not lastCell, If(format = DataFormats.CommaSeparatedValue, ",", vbTab), If(inLastRow, "", Environment.NewLine))
+        Return If(Selected, If(Value, "").ToString(), "") & If(Not lastCell, If(format = DataFormats.CommaSeparatedValue, ",", vbTab), If(inLastRow, "", Environment.NewLine))
     End Function
     Protected Overrides Function GetFormattedValue(value As Object, rowIndex As Integer, ByRef cellStyle As DataGridViewCellStyle, valueTypeConverter As System.ComponentModel.TypeConverter, formattedValueTypeConverter As System.ComponentModel.TypeConverter, context As DataGridViewDataErrorContexts) As Object
         Dim fv As Object

@@ -16,7 +16,7 @@ Public Class SortableBindingList(Of T As Class)
         For i As Integer = 0 To Count - 1
             Dim item As T = Me(i)
             ' Returns the first index whose property value equals key, or -1 when none does.
-            If [property].GetValue(item).Equals(key) Then
+            If Object.Equals([property].GetValue(item), key) Then
                 Return i
             End If
         Next

@@ -69,6 +69,19 @@ Public Class GridTests
     End Sub
 
     <Fact>
+    Sub PasteKeepsALeadingEmptyCell()
+        _grid.Columns.Add("c0", "c0")
+        _grid.Columns.Add("c1", "c1")
+        _grid.Rows.Add(3)
+        _grid.CurrentCell = _grid(0, 0)
+        Assert.True(Cola(vbTab & "z"))
+        Assert.Equal("z", _grid(1, 0).Value)
+        Assert.True(Cola("a" & vbTab & "b" & vbCrLf & "c" & vbTab & "d" & vbCrLf))
+        Assert.Equal({"a", "b", "c", "d"}, {_grid(0, 0).Value, _grid(1, 0).Value, _grid(0, 1).Value, _grid(1, 1).Value})
+        Assert.Null(_grid(0, 2).Value)
+    End Sub
+
+    <Fact>
     Sub PasteUsesThePropertysTypeConverter()
         Dim lista As New BindingList(Of Referencial2) From {New Referencial2 With {.Nome = "SAD69"}}
         _grid.DataSource = lista
@@ -87,6 +100,31 @@ Public Class GridTests
         Using New MyCultureOverride("en")
             Assert.Equal("123.5" & vbTab & "x" & Environment.NewLine & vbTab & "y", _grid.GetClipboardContent().GetText().TrimEnd())
         End Using
+    End Sub
+
+    <Fact>
+    Sub StationCellCopiesOnlyWhenSelected()
+        For i = 0 To 2
+            _grid.Columns.Add(New DatagridViewStationColumn With {.Helper = New HelperDeTeste})
+        Next
+        _grid.Rows.Add(1234.56, 1234.56, 1234.56)
+        _grid.ClearSelection()
+        _grid(0, 0).Selected = True
+        _grid(2, 0).Selected = True
+        Using New MyCultureOverride("en")
+            Assert.Equal("1234.56" & vbTab & vbTab & "1234.56", _grid.GetClipboardContent().GetText().TrimEnd())
+        End Using
+    End Sub
+
+    <Fact>
+    Sub FindSkipsItemsWithoutAValue()
+        Dim lista As New SortableBindingList(Of Referencial2)
+        For Each nome In {"Natal", "Recife", Nothing, "Recife", "Belém"}
+            lista.Add(New Referencial2 With {.Nome = nome})
+        Next
+        Dim prop = TypeDescriptor.GetProperties(GetType(Referencial2))("Nome")
+        Assert.Equal(4, CType(lista, IBindingList).Find(prop, "Belém"))
+        Assert.Equal(-1, CType(lista, IBindingList).Find(prop, "Olinda"))
     End Sub
 
     Private Shared Sub Clica(editor As Control)
