@@ -89,7 +89,7 @@ Public NotInheritable Class CyretiaIO
 
         Try
 
-            If Process.GetProcessById(remoteId) Is Nothing Then
+            If Process.GetProcessById(remoteId).HasExited Then
 
                 Return True
 
@@ -97,8 +97,8 @@ Public NotInheritable Class CyretiaIO
 
         Catch
 
-            ' GetProcessById throws when no process has that id, and that counts as a
-            ' disconnect.
+            ' GetProcessById throws when no process has that id (Mono instead returns one that
+            ' has exited), and that counts as a disconnect.
             Return True
 
         End Try

@@ -261,14 +261,13 @@ Public Class FormOrdenaCols
             ' Visible values were stored from Booleans, so they read back as "True" or "False".
             If node.GetAttribute("visible").Value = "True" Then
                 l.Add(col)
-                col.DisplayIndex = CInt(node.GetAttribute("index").Value)
             Else
                 lbOrigem.Items.Add(New NameParse With {.Col = col})
             End If
         Next
         ' Visible columns are listed by the stored index; hidden ones keep the grid's column
-        ' order.
-        l.Sort(Function(da, db) da.DisplayIndex.CompareTo(db.DisplayIndex))
+        ' order. The grid itself changes only on OK.
+        l.Sort(Function(da, db) CInt(n.GetNode(da.Name).GetAttribute("index").Value).CompareTo(CInt(n.GetNode(db.Name).GetAttribute("index").Value)))
 
         For Each col As DataGridViewColumn In l
             lbDestino.Items.Add(New NameParse With {.Col = col})

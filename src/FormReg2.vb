@@ -80,21 +80,19 @@ Friend NotInheritable Class FormReg2
     End Sub
 
     Private Sub Navegue(url As String)
-        If TemInternet() Then
-            Dim timeOutCount = 1
-            ' SetWebView is Async Sub and returns before CoreWebView2 exists, so navigation must
-            ' wait for it.
-            While webView.CoreWebView2 Is Nothing AndAlso timeOutCount < 1000
-                Application.DoEvents()
-                Thread.Sleep(10)
-                timeOutCount += 1
-            End While
-            If webView.CoreWebView2 Is Nothing Then
-                MsgBox("Tempo esgotado!")
-            Else
-                _processando = True
-                webView.CoreWebView2.Navigate(url)
-            End If
+        Dim timeOutCount = 1
+        ' SetWebView is Async Sub and returns before CoreWebView2 exists, so both kinds of
+        ' navigation must wait for it.
+        While webView.CoreWebView2 Is Nothing AndAlso timeOutCount < 1000
+            Application.DoEvents()
+            Thread.Sleep(10)
+            timeOutCount += 1
+        End While
+        If webView.CoreWebView2 Is Nothing Then
+            MsgBox("Tempo esgotado!")
+        ElseIf TemInternet() Then
+            _processando = True
+            webView.CoreWebView2.Navigate(url)
         Else
             webView.CoreWebView2.NavigateToString(h("SemInternet"))
         End If

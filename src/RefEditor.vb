@@ -240,7 +240,9 @@ Public NotInheritable Class RefEditor
     End Sub
 
     Private Sub dt_SelectionChanged(sender As Object, e As System.EventArgs) Handles dt.SelectionChanged
-        If Not _processa Then Exit Sub
+        ' The grid also raises this with no row selected, while the selection moves or the grid
+        ' is disposed.
+        If Not _processa OrElse dt.SelectedRows.Count = 0 Then Exit Sub
         Referencial = CType(dt.SelectedRows(0).DataBoundItem, Referencial2)
         Desenha()
     End Sub

@@ -8,6 +8,7 @@ Imports cyretia
 Public NotInheritable Class Referencial2
 
     Protected _id As String
+    Private Shared _ultimoId As Integer = 1
     Const g2r As Double = Math.PI / 180 'Graus para Rad
     Private _dx, _dy, _dz As Double
     Public Const ay_WGS84 As Double = 6378137
@@ -116,16 +117,18 @@ Public NotInheritable Class Referencial2
     End Property
 
     ''' <summary>
-    ''' The new id is one above the highest numeric value name under REFERENCIAL, and never less
-    ''' than 2. A non-numeric value name makes CInt throw.
+    ''' The new id is one above the highest numeric value name under REFERENCIAL, and above any id
+    ''' already given out, which is not saved until OK. It is never less than 2. A non-numeric value
+    ''' name makes CInt throw.
     ''' </summary>
     Public Sub New()
-        Dim iProx As Integer = 1
+        Dim iProx As Integer = _ultimoId
         GERAL.LoadReferencesFromIniFileIfEmpty()
         For Each sIndice As String In GERAL.Galrivio2Key().CreateSubKey("REFERENCIAL").GetValueNames
             iProx = Math.Max(iProx, CInt(sIndice))
         Next
-        _id = iProx + 1
+        _ultimoId = iProx + 1
+        _id = _ultimoId
     End Sub
 
     Public Overrides Function ToString() As String

@@ -13,8 +13,9 @@ Imports System.Web
 Namespace Global.Microsoft.Web.WebView2.Core
 
     Public NotInheritable Class CoreWebView2Environment
+        ''' <summary>Completes later, as the real one does, so a caller's Await resumes after it returns.</summary>
         Public Shared Function CreateAsync(browserExecutableFolder As String, userDataFolder As String) As Task(Of CoreWebView2Environment)
-            Return Task.FromResult(New CoreWebView2Environment())
+            Return Task.Run(Function() New CoreWebView2Environment())
         End Function
     End Class
 

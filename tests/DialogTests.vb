@@ -70,9 +70,28 @@ Public Class DialogTests
             Assert.Equal(23, RefEditor.Fuso)
             r.Close()
         End Using
-        ' Mono's grid clears its selection while it is disposed, and the handler's error comes
-        ' through the message loop: let it pass here, not in the next dialog's loop.
-        Espera(0.3)
+    End Sub
+
+    <Fact>
+    Sub TwoDatumsAddedInOneSessionAreBothSaved()
+        Dim ids As New List(Of String)
+        Using r As New RefEditor("pt-BR")
+            r.Show()
+            Dim lista = CType(Privado(r, "_listaRef"), ComponentModel.BindingList(Of Referencial2))
+            For Each nome In {"Novo1", "Novo2"}
+                Dim novo = lista.AddNew()
+                novo.Nome = nome
+                ids.Add(novo.ID)
+            Next
+            CType(Privado(r, "Botoes1"), OkCancelHelp).btOk.PerformClick()
+        End Using
+        Dim chave = GERAL.Galrivio2Key().CreateSubKey("REFERENCIAL")
+        Try
+            Assert.StartsWith("Novo1,", GERAL.GetCyretiaConfig("REFERENCIAL", ids(0), ""))
+            Assert.StartsWith("Novo2,", GERAL.GetCyretiaConfig("REFERENCIAL", ids(1), ""))
+        Finally
+            ids.Distinct().ToList().ForEach(Sub(id) chave.DeleteValue(id))
+        End Try
     End Sub
 
     <Fact>
@@ -108,6 +127,25 @@ Public Class DialogTests
         End Using
         Assert.Equal({"a", "c", "b"}, grid.Columns.Cast(Of DataGridViewColumn).Select(Function(c) c.Name & If(c.Visible, "", "-")).ToArray())
         Assert.Equal("default", doc.DocumentElement.FirstChild.Attributes("current").Value)
+    End Sub
+
+    <Fact>
+    Sub TemplateListsItsStoredOrderAndOnlyOkAppliesIt()
+        Dim grid As New DataGridView2
+        For Each nome In {"A", "B", "C", "D", "E"}
+            grid.Columns.Add(nome, nome)
+        Next
+        Dim doc As New XmlDocument
+        doc.LoadXml("<raiz><modelos current='t'><item id='t'><E visible='True' index='0'/><A visible='True' index='1'/>" &
+                    "<C visible='True' index='2'/><D visible='True' index='3'/><B visible='False' index='4'/></item></modelos></raiz>")
+        For Each confirma In {False, True}
+            Using f As New FormOrdenaCols("pt-BR", grid, doc.DocumentElement.FirstChild)
+                f.Show()
+                Assert.Equal({"E", "A", "C", "D"}, CType(Privado(f, "lbDestino"), ListBox).Items.Cast(Of Object).Select(Function(o) o.ToString()).ToArray())
+                If confirma Then CType(Privado(f, "OkCancelHelp1"), OkCancelHelp).btOk.PerformClick()
+            End Using
+            Assert.Equal(If(confirma, {"E", "A", "C", "D"}, {"A", "B", "C", "D", "E"}), grid.GetColumnsVisibleSortedByDisplayIndex().Select(Function(c) c.Name).ToArray())
+        Next
     End Sub
 
     <Fact>
@@ -186,15 +224,45 @@ Public Class DialogTests
     End Sub
 
     <Fact>
+    Sub PreviewPageDrawsATextHoldingAnAmpersand()
+        Dim texto As New Texto With {.Ponto = New Ponto2D(1, 1), .Txt = "Área & Volume", .Id = "t"}
+        Dim pagina = Path.Combine(Path.GetTempPath(), "htmlsvg.html")
+        File.WriteAllText(pagina, My.Resources.htmlsvg.Replace("</body>", "<script>document.title = updateItem('t', """ & texto.Svg(New Ponto2D(0, 0)) &
+                          """) + '|' + document.getElementById('t').textContent + '|' + (document.getElementById('t').getBBox().width > 0);</script></body>"))
+        Dim chromium = Process.Start(New ProcessStartInfo("chromium", "--headless --no-sandbox --disable-gpu --dump-dom file://" & pagina) With {.UseShellExecute = False, .RedirectStandardOutput = True, .RedirectStandardError = True})
+        Assert.Contains("<title>true|Área &amp; Volume|true</title>", chromium.StandardOutput.ReadToEnd())
+    End Sub
+
+    <Fact>
     Sub HelperRefEditorAnswersOkOrCancel()
         Dim exe = GetType(GERAL).Assembly.Location
+        GERAL.SetCyretiaConfig("GERAL", "REFERENCIAL", "0")
         Responde("key Escape")
         Assert.Equal({CyretiaIO.Cancel}, CyretiaIO.GetNewClient(exe).GetSyncResponse("refereceeditor", "pt-BR"))
-        Assert.Equal("", GERAL.GetCyretiaConfig("GERAL", "REFLOCALX", ""))
-        Responde("mousemove --window %1 735 497 click 1")
+        Assert.Equal("0", GERAL.GetCyretiaConfig("GERAL", "REFERENCIAL", ""))
+        ' The grid lists WGS84, then the saved datums in the order the settings give them.
+        GERAL.LoadReferencesFromIniFileIfEmpty()
+        Dim ids = GERAL.Galrivio2Key().CreateSubKey("REFERENCIAL").GetValueNames()
+        Dim linha = 1 + Array.FindIndex(ids, Function(id) GERAL.GetCyretiaConfig("REFERENCIAL", id, "").StartsWith("SIRGAS2000,"))
+        Responde("mousemove --window %1 495 " & (74 + 22 * linha) & " click 1 sleep 1 mousemove --window %1 735 497 click 1")
         Assert.Equal({CyretiaIO.Ok}, CyretiaIO.GetNewClient(exe).GetSyncResponse("refereceeditor", "pt-BR"))
-        ' The helper saved its settings on OK, and this process reads them.
-        Assert.Equal(227159.83, GERAL.GetCyretiaConfig("GERAL", "REFLOCALX", 0.0))
+        ' The helper saved the datum picked on OK, and this process reads it.
+        Assert.Equal("2", GERAL.GetCyretiaConfig("GERAL", "REFERENCIAL", ""))
+    End Sub
+
+    <Fact>
+    Sub EachSideSeesTheOtherEnd()
+        Dim exe = GetType(GERAL).Assembly.Location
+        ' A helper that ends without answering.
+        Process.Start("sh", "-c 'sleep 3; pkill -f ""cyretiaUtils5.exe.CyretiaIO_Start""'")
+        Assert.Equal({CyretiaIO.Disconected}, CyretiaIO.GetNewClient(exe).GetSyncResponse("semresposta"))
+        ' A helper whose caller ends while it serves.
+        Dim chamador = Process.Start(New ProcessStartInfo("sleep", "4") With {.UseShellExecute = False})
+        Dim argumentos = String.Join(CyretiaIO.Separator, {CyretiaIO.StartCommand, CStr(chamador.Id), "canal"})
+        Dim helper = Process.Start(New ProcessStartInfo(exe, argumentos) With {.UseShellExecute = False})
+        Dim terminou = helper.WaitForExit(20000)
+        If Not terminou Then helper.Kill()
+        Assert.True(terminou)
     End Sub
 
     ''' <summary>Acts on the helper's RefEditor window; a helper left open after 60 s is ended.</summary>

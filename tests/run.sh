@@ -1,6 +1,6 @@
 #!/usr/bin/env bash
 # Builds the program and its tests, then runs the tests under Mono on a virtual display.
-# Needs the dotnet SDK and Debian's mono-devel, xvfb, xdotool and gcc.
+# Needs the dotnet SDK and Debian's mono-devel, xvfb, xdotool, gcc and chromium (the preview page is checked in it).
 set -uo pipefail
 cd "$(dirname "$0")/.."
 dotnet build tests/cyretiaUtils5.Tests.vbproj -c Release -nologo -v q && dotnet build examples/PluginExample/PluginExample.vbproj -c Release -nologo -v q || exit 1
