@@ -97,8 +97,8 @@ Public NotInheritable Class CyretiaIO
 
         Catch
 
-            ' GetProcessById throws when no process has that id (Mono instead returns one that
-            ' has exited), and that counts as a disconnect.
+            ' GetProcessById throws when no process has that id, and that counts as a
+            ' disconnect. Mono may instead still return the ended process, with HasExited set.
             Return True
 
         End Try
