@@ -267,7 +267,7 @@ Public Class FormOrdenaCols
         Next
         ' Visible columns are listed by the stored index; hidden ones keep the grid's column
         ' order. The grid itself changes only on OK.
-        l.Sort(Function(da, db) CInt(n.GetNode(da.Name).GetAttribute("index").Value).CompareTo(CInt(n.GetNode(db.Name).GetAttribute("index").Value)))
+        l = l.OrderBy(Function(c) CInt(n.GetNode(c.Name).GetAttribute("index").Value)).ToList()
 
         For Each col As DataGridViewColumn In l
             lbDestino.Items.Add(New NameParse With {.Col = col})
