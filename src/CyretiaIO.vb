@@ -36,7 +36,7 @@ Public NotInheritable Class CyretiaIO
     Public Overrides Function ToString() As String
 
         Dim mode As CyretiaIOMode = _mode
-        Dim remoteId As Integer = If(mode = CyretiaIOMode.Client, _clientId, _serverId)
+        Dim remoteId As Integer = If(mode = CyretiaIOMode.Client, _serverId, _clientId)
 
 
         ' GetProcessById throws if that process has already exited.
@@ -401,7 +401,8 @@ Public NotInheritable Class CyretiaIO
 
         Try
 
-            Process.GetProcessById(_serverId).Kill()
+            ' Only a client ends its helper. In a helper, _serverId holds its own id.
+            If _mode = CyretiaIOMode.Client Then Process.GetProcessById(_serverId).Kill()
 
         Catch
 

@@ -263,6 +263,8 @@ Public Class DialogTests
         Dim terminou = helper.WaitForExit(20000)
         If Not terminou Then helper.Kill()
         Assert.True(terminou)
+        ' It ends by returning from its loop, not by killing itself.
+        Assert.Equal(0, helper.ExitCode)
     End Sub
 
     ''' <summary>Acts on the helper's RefEditor window; a helper left open after 60 s is ended.</summary>
