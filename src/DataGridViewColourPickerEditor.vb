@@ -22,11 +22,11 @@ Public Class DataGridViewColourPickerEditor
 
     ''' <summary>
     ''' Both directions go through the colour's name, such as "Red". This must match how the cell
-    ''' turns its formatted value back into a selection.
+    ''' turns its formatted value back into a selection. With no colour selected the value is "".
     ''' </summary>
     Public Property EditingControlFormattedValue() As Object Implements System.Windows.Forms.IDataGridViewEditingControl.EditingControlFormattedValue
         Get
-            Return Me.SelectedItem.Name
+            Return If(Me.SelectedItem Is Nothing, "", Me.SelectedItem.Name)
         End Get
         Set(ByVal value As Object)
             Me.SelectedItem = Color.FromName(CStr(value))
@@ -54,7 +54,7 @@ Public Class DataGridViewColourPickerEditor
     End Property
 
     Public Function GetEditingControlFormattedValue(ByVal context As System.Windows.Forms.DataGridViewDataErrorContexts) As Object Implements System.Windows.Forms.IDataGridViewEditingControl.GetEditingControlFormattedValue
-        Return Me.SelectedItem.Name
+        Return If(Me.SelectedItem Is Nothing, "", Me.SelectedItem.Name)
     End Function
 
     Public Sub PrepareEditingControlForEdit(ByVal selectAll As Boolean) Implements System.Windows.Forms.IDataGridViewEditingControl.PrepareEditingControlForEdit

@@ -127,6 +127,17 @@ Public Class GridTests
         Assert.Equal(-1, CType(lista, IBindingList).Find(prop, "Olinda"))
     End Sub
 
+    <Fact>
+    Sub ColourEditorGivesTheNameOfItsColourOrNone()
+        Using editor As New DataGridViewColourPickerEditor With {.EditingControlDataGridView = _grid}
+            editor.EditingControlFormattedValue = "Red"
+            Assert.Equal("Red", editor.GetEditingControlFormattedValue(DataGridViewDataErrorContexts.Formatting))
+            editor.EditingControlFormattedValue = ""
+            Assert.Equal("", editor.GetEditingControlFormattedValue(DataGridViewDataErrorContexts.Formatting))
+            Assert.Equal("", editor.EditingControlFormattedValue)
+        End Using
+    End Sub
+
     Private Shared Sub Clica(editor As Control)
         editor.GetType().GetMethod("btGetValor_Click", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(editor, {Nothing, EventArgs.Empty})
     End Sub
