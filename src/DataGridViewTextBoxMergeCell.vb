@@ -18,7 +18,7 @@ Public Class DataGridViewTextBoxMergeCell
     ''' columnSpan 4 becomes 2.
     ''' </summary>
     Public Sub SetSpan(columnSpan As Integer, rowSpan As Integer)
-        Dim colsByDisplayIndex as List(Of DataGridViewColumn) = getColsByDisplayIndex()
+        Dim colsByDisplayIndex as List(Of DataGridViewColumn) = If(Me.DataGridView Is Nothing, Nothing, getColsByDisplayIndex())
         If Me.DataGridView IsNot Nothing AndAlso Pai(colsByDisplayIndex) Is Me Then
             If columnSpan < 0 Then columnSpan = 1
             If columnSpan + Me.DisplayIndex > Me.DataGridView.ColumnCount Then columnSpan = Me.DataGridView.ColumnCount - DisplayIndex

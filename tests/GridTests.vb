@@ -128,6 +128,20 @@ Public Class GridTests
     End Sub
 
     <Fact>
+    Sub MergeCellSpansOnlyInsideAGrid()
+        Dim solta As New DataGridViewTextBoxMergeCell
+        solta.SetSpan(2, 2)
+        For i = 0 To 2
+            _grid.Columns.Add(New DataGridViewColumn(New DataGridViewTextBoxMergeCell))
+        Next
+        _grid.Rows.Add(2)
+        Dim dono = CType(_grid(0, 0), DataGridViewTextBoxMergeCell)
+        dono.SetSpan(5, 2)
+        Assert.Equal({3, 2}, {dono.ColumnSpan, dono.RowSpan})
+        Assert.Same(dono, CType(_grid(2, 1), DataGridViewTextBoxMergeCell).Pai())
+    End Sub
+
+    <Fact>
     Sub ColourEditorGivesTheNameOfItsColourOrNone()
         Using editor As New DataGridViewColourPickerEditor With {.EditingControlDataGridView = _grid}
             editor.EditingControlFormattedValue = "Red"
