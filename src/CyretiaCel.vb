@@ -10,7 +10,7 @@ Public MustInherit Class CyretiaCel
     Protected Overrides Function GetPreferredSize(graphics As Graphics, cellStyle As DataGridViewCellStyle, rowIndex As Integer, constraintSize As Size) As Size
         ' Adds _larguraExtras (22 px) to the right padding so autosizing leaves room for the icon
         ' that derived cells paint there.
-        cellStyle.Padding = New System.Windows.Forms.Padding(cellStyle.Padding.Left, cellStyle.Padding.Top, cellStyle.Padding.Right + _larguraExtras, Style.Padding.Bottom)
+        cellStyle.Padding = New System.Windows.Forms.Padding(cellStyle.Padding.Left, cellStyle.Padding.Top, cellStyle.Padding.Right + _larguraExtras, cellStyle.Padding.Bottom)
         Return MyBase.GetPreferredSize(graphics, cellStyle, rowIndex, constraintSize)
     End Function
 

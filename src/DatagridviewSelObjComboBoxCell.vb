@@ -145,17 +145,19 @@ Public Class DatagridviewSelObjComboBoxCell
         Return formattedValue
     End Function
     ''' <summary>
-    ''' Nothing is painted when ObjTipo is NaoDefinido. Otherwise the left padding grows by
-    ''' _larguraExtras so the text starts after the icon. With height 24 and _larguraExtras 16, the
-    ''' icon top is cell top + 4 + 2 = 6.
+    ''' With ObjTipo NaoDefinido the cell is painted as a plain text cell. Otherwise the left
+    ''' padding grows by _larguraExtras so the text starts after the icon. With height 24 and
+    ''' _larguraExtras 16, the icon top is cell top + 4 + 2 = 6.
     ''' </summary>
     Protected Overrides Sub Paint(graphics As Graphics, clipBounds As Rectangle, cellBounds As Rectangle, rowIndex As Integer, cellState As DataGridViewElementStates, value As Object, formattedValue As Object, errorText As String, cellStyle As DataGridViewCellStyle, advancedBorderStyle As DataGridViewAdvancedBorderStyle, paintParts As DataGridViewPaintParts)
         If ObjTipo <> cyretia.Utils5.ObjTipo.NaoDefinido Then
             Using bit = CType(GERAL.GetImage(ObjTipo), Bitmap)
-                If bit IsNot Nothing Then cellStyle.Padding = New Padding(cellStyle.Padding.Left + _larguraExtras, cellStyle.Padding.Top, cellStyle.Padding.Right, Style.Padding.Bottom)
+                If bit IsNot Nothing Then cellStyle.Padding = New Padding(cellStyle.Padding.Left + _larguraExtras, cellStyle.Padding.Top, cellStyle.Padding.Right, cellStyle.Padding.Bottom)
                 MyBase.Paint(graphics, clipBounds, cellBounds, rowIndex, cellState, value, formattedValue, errorText, cellStyle, advancedBorderStyle, paintParts)
                 If bit IsNot Nothing Then graphics.DrawImage(GERAL.GetNearestNeighbor(bit), cellBounds.Left + 2, cellBounds.Top + CInt((cellBounds.Height - _larguraExtras) / 2) + 2)
             End Using
+        Else
+            MyBase.Paint(graphics, clipBounds, cellBounds, rowIndex, cellState, value, formattedValue, errorText, cellStyle, advancedBorderStyle, paintParts)
         End If
 
     End Sub

@@ -142,6 +142,20 @@ Public Class GridTests
     End Sub
 
     <Fact>
+    Sub ObjectCellWithoutATypeIsPaintedAsText()
+        Dim col As New DatagridviewSelObjColumn
+        col.DefaultCellStyle.BackColor = Color.Red
+        _grid.Columns.Add(col)
+        _grid.Rows.Add(1)
+        _grid.ClearSelection()
+        Using imagem As New Bitmap(_grid.Width, _grid.Height)
+            _grid.DrawToBitmap(imagem, New Rectangle(Point.Empty, imagem.Size))
+            Dim r = _grid.GetCellDisplayRectangle(0, 0, False)
+            Assert.Equal(Color.Red.ToArgb(), imagem.GetPixel(r.X + r.Width \ 2, r.Y + r.Height \ 2).ToArgb())
+        End Using
+    End Sub
+
+    <Fact>
     Sub ColourEditorGivesTheNameOfItsColourOrNone()
         Using editor As New DataGridViewColourPickerEditor With {.EditingControlDataGridView = _grid}
             editor.EditingControlFormattedValue = "Red"
