@@ -109,11 +109,11 @@ Public Class PolyVertice
 
     Public Shadows Sub Reverse()
         Dim np As New PolyVertice
-        For i = Count To 1 Step -1
-            Dim k As Integer = If(i = Count, Count - 1, i - 1)
-            ' New vertex order is 0, Count-1, ..., 1. Each vertex takes the negated bulge of the
-            ' original segment that ended at it, because that segment now starts there and runs
-            ' the other way.
+        For i = If(Fechada, Count, Count - 1) To If(Fechada, 1, 0) Step -1
+            Dim k As Integer = If(i Mod Count = 0, Count - 1, i - 1)
+            ' New vertex order is 0, Count-1, ..., 1 when closed and Count-1, ..., 0 when open.
+            ' Each vertex takes the negated bulge of the original segment that ended at it,
+            ' because that segment now starts there and runs the other way.
             np.Add(New Ponto2D(Me(i Mod Count).X, Me(i Mod Count).Y, -Me(k).Bulge, Me(k).R2, Me(k).L))
         Next
         Clear()

@@ -182,6 +182,16 @@ Public Class GeometryTests
         Assert.False(q.PointInPolygon(New Ponto2D(1.5, 0.5)))
     End Sub
 
+    <Fact>
+    Sub OpenPolylineReversesEndToEnd()
+        Dim p As New PolyVertice
+        p.AddRange({New Ponto2D(0, 0), New Ponto2D(2, 0, 1), New Ponto2D(2, 2)})
+        Dim meio = p.Curva(1).GetPointAtParam(0.5)
+        p.Reverse()
+        Assert.True(p(0).Equal(New Ponto2D(2, 2)) And p(1).Equal(New Ponto2D(2, 0)) And p(2).Equal(New Ponto2D(0, 0)))
+        Assert.True(p.Curva(0).GetPointAtParam(0.5).Equal(meio))
+    End Sub
+
     <Theory>
     <InlineData(True)>
     <InlineData(False)>
