@@ -135,6 +135,8 @@ Public Class Curva2D
         End Get
         Set
             _inicio.R2 = Value
+            ' As with Bulge, re-assigning Final recomputes _L1 and _L2 for the new end radius.
+            Final = _final
         End Set
     End Property
 
@@ -615,7 +617,8 @@ Public Class Curva2D
 
     ''' <summary>
     ''' Intersections of the untrimmed supports: infinite lines and whole circles. Parallel lines,
-    ''' and circles that miss, touch or share a centre, give an empty array.
+    ''' and circles that miss, touch or share a centre, give an empty array. A spiral throws
+    ''' NotImplementedException.
     ''' </summary>
     Function CalcCruzaExtend(c2 As Curva2D) As Ponto2D()
         Dim aa As New PolyVertice
@@ -731,7 +734,8 @@ Public Class Curva2D
                         End If
                     Case Else
                         'tipo curva nao prevista
-                        Return c2.CalcCruzaExtend(Me)
+                        ' A spiral hands an arc back here, so this throws as the line's branch does.
+                        Throw New NotImplementedException
                 End Select
 
 

@@ -131,6 +131,14 @@ Public Class GeometryTests
         Return c
     End Function
 
+    <Fact>
+    Sub SpiralGivenANewEndRadiusFollowsIt()
+        Dim c As New Curva2D(New Ponto2D(10, 20, 200, 100, 50), New Ponto2D(60, 20))
+        c.R2 = 150
+        Dim feita As New Curva2D(New Ponto2D(10, 20, 200, 150, 50), New Ponto2D(60, 20))
+        Assert.True(c.GetPointAtParam(0.5).Equal(feita.GetPointAtParam(0.5)))
+    End Sub
+
     <Theory>
     <InlineData(200, 100)>
     <InlineData(-100, 200)>
@@ -163,6 +171,13 @@ Public Class GeometryTests
         Dim b As New Curva2D(New Ponto2D(5, 0), New Ponto2D(5, 10))
         Assert.Empty(a.CalcCruzaExtend(b))
         Assert.Single(a.CalcCruzaExtend(New Curva2D(New Ponto2D(-5, 2), New Ponto2D(5, 4))))
+    End Sub
+
+    <Fact>
+    Sub ExtendingAnArcToASpiralIsNotImplemented()
+        Dim arco As New Curva2D(New Ponto2D(0, 0), New Ponto2D(2, 0), New Ponto2D(1, 1))
+        Assert.Throws(Of NotImplementedException)(Function() arco.CalcCruzaExtend(Espiral(200, 100)))
+        Assert.Throws(Of NotImplementedException)(Function() Espiral(200, 100).CalcCruzaExtend(arco))
     End Sub
 
     Private Shared Function Quadrado(antiHorario As Boolean) As PolyVertice
