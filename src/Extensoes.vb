@@ -20,9 +20,10 @@ Public Module Extensoes
     Public Function GetChildNodeById(ByVal node As XmlNode, ByVal id As String, Optional ByVal tipo As String = "") As XmlNode
         If node Is Nothing Then Return Nothing
         For Each n As XmlNode In node.ChildNodes
-            ' GetAttribute adds an empty id attribute to each scanned child that lacks one, so a
-            ' search also changes the document.
-            If n.GetAttribute("id").Value = id Then
+            ' Only elements are scanned; comments and text have no attributes. GetAttribute adds
+            ' an empty id attribute to each scanned element that lacks one, so a search also
+            ' changes the document.
+            If TypeOf n Is XmlElement AndAlso n.GetAttribute("id").Value = id Then
                 Return n
             End If
         Next

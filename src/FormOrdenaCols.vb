@@ -48,6 +48,7 @@ Public Class FormOrdenaCols
 
         'Monta a tabela de templates conhecidos
         For Each n As XmlNode In _nodeTemplatesClone.ChildNodes
+            If TypeOf n IsNot XmlElement Then Continue For
             Dim dtr As DataGridViewRow = dtTemplates.Rows(dtTemplates.Rows.Add)
             dtr.Tag = n
             dtr.Cells(0).Value = n.GetAttribute("id").Value

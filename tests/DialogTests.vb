@@ -115,7 +115,7 @@ Public Class DialogTests
         Next
         grid.Columns("c").Visible = False
         Dim doc As New XmlDocument
-        doc.LoadXml("<raiz><modelos current=''/></raiz>")
+        doc.LoadXml("<raiz><modelos current=''><!-- modelos --></modelos></raiz>")
         Using f As New FormOrdenaCols("pt-BR", grid, doc.DocumentElement.FirstChild)
             f.Show()
             Dim origem = CType(Privado(f, "lbOrigem"), ListBox), destino = CType(Privado(f, "lbDestino"), ListBox)
