@@ -582,7 +582,8 @@ Public Module GERAL
     ''' <summary>
     ''' Returns f if it opens with no sharing. Otherwise it tries name(1).ext, name(2).ext and so
     ''' on, e.g. C:\p\a.dwg becomes C:\p\a(1).dwg. OpenOrCreate means the returned file exists on
-    ''' disk afterwards.
+    ''' disk afterwards. Only a candidate that exists is passed over; one that can't be created,
+    ''' such as one in a missing folder, throws to the caller.
     ''' </summary>
     Public Function GetFileNameIfOpen(f As String) As String
         Dim number As Integer = 1
@@ -593,7 +594,7 @@ Public Module GERAL
                 Using archive As FileStream = File.Open(f, FileMode.OpenOrCreate, FileAccess.ReadWrite, FileShare.None)
                     Return f
                 End Using
-            Catch
+            Catch When File.Exists(f)
                 f = nome_hora & "(" & number & ")" & fif.Extension
                 number += 1
             End Try

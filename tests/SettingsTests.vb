@@ -14,6 +14,16 @@ Public Class SettingsTests
     End Sub
 
     <Fact>
+    Sub FileInUseGetsTheNextFreeNameAndAMissingFolderThrows()
+        Dim pasta = Directory.CreateDirectory(Path.Combine(Path.GetTempPath(), Path.GetRandomFileName())).FullName
+        Dim f = Path.Combine(pasta, "a.dwg")
+        Using File.Open(f, FileMode.Create, FileAccess.ReadWrite, FileShare.None)
+            Assert.Equal(Path.Combine(pasta, "a(1).dwg"), GERAL.GetFileNameIfOpen(f))
+        End Using
+        Assert.Throws(Of DirectoryNotFoundException)(Function() GERAL.GetFileNameIfOpen(Path.Combine(pasta, "nada", "a.dwg")))
+    End Sub
+
+    <Fact>
     Sub NameKeepsNoLineBreak()
         Assert.Equal("linha1_quebralinha_linha2", GERAL.ValidaNome("linha1" & vbCrLf & "linha2"))
     End Sub
