@@ -25,7 +25,7 @@ Public Class Circulo
 
     Public Function Svg(start As Ponto2D) As String Implements DesenhaSvg.Svg
         ' Coordinates are offsets from start, with Y flipped because SVG's y axis grows downward.
-        Return "<circle cx='" & (Centro.X - start.X) & "' cy='" & (start.Y - Centro.Y) & "' r='" & Raio & "' id='" & Id & "' style='" & Estilo & "' class='" & ClassName & "'/>"
+        Return "<circle cx='" & (Centro.X - start.X) & "' cy='" & (start.Y - Centro.Y) & "' r='" & Raio & "' id='" & Net.WebUtility.HtmlEncode(Id) & "' style='" & Net.WebUtility.HtmlEncode(Estilo) & "' class='" & Net.WebUtility.HtmlEncode(ClassName) & "'/>"
     End Function
 
     Public Property ClassName As String Implements DesenhaSvg.ClassName

@@ -794,7 +794,7 @@ Public Class Curva2D
         End Select
 
 
-        s = s & "' id='" & Id & "' style='" & Estilo & "' class='" & ClassName & "'/>"
+        s = s & "' id='" & Net.WebUtility.HtmlEncode(Id) & "' style='" & Net.WebUtility.HtmlEncode(Estilo) & "' class='" & Net.WebUtility.HtmlEncode(ClassName) & "'/>"
         Return s
     End Function
 

@@ -1,5 +1,6 @@
 ''' <summary>
-''' Svg returns the item's markup as a string, given a start point.
+''' Svg returns the item's markup as a string, given a start point. Ids, styles, class names and
+''' text are HTML-encoded in it, so they may hold an ampersand, a less-than sign or quotes.
 ''' </summary>
 Public Interface DesenhaSvg
 

@@ -101,11 +101,11 @@ Public Class DimAlign
 
         ' marker-start and marker-end need markers with ids dimSetaIni and dimSetaFim defined in
         ' the enclosing SVG.
-        Return "<g id='" & Id & "' style='" & Estilo & "' class='" & Me.ClassName & "'>" &
+        Return "<g id='" & Net.WebUtility.HtmlEncode(Id) & "' style='" & Net.WebUtility.HtmlEncode(Estilo) & "' class='" & Net.WebUtility.HtmlEncode(Me.ClassName) & "'>" &
                 "<line x1='" & (p1a.X - start.X) & "' y1='" & (start.Y - p1a.Y) & "' x2='" & (p2a.X - start.X) & "' y2='" & (start.Y - p2a.Y) & "'/>" &
                 "<line x1='" & (p1b.X - start.X) & "' y1='" & (start.Y - p1b.Y) & "' x2='" & (p2b.X - start.X) & "' y2='" & (start.Y - p2b.Y) & "'/>" &
                 "<line x1='" & (p3a.X - start.X) & "' y1='" & (start.Y - p3a.Y) & "' x2='" & (p3b.X - start.X) & "' y2='" & (start.Y - p3b.Y) & "' marker-end='url(#dimSetaFim)' marker-start='url(#dimSetaIni)'/>" &
-                "<text x='" & (pt.X - start.X) & "' y='" & (start.Y - pt.Y) & "' transform='rotate(" & ang & "," & (pt.X - start.X) & "," & (start.Y - pt.Y) & ")'>" & Me.Text & "</text>" &
+                "<text x='" & (pt.X - start.X) & "' y='" & (start.Y - pt.Y) & "' transform='rotate(" & ang & "," & (pt.X - start.X) & "," & (start.Y - pt.Y) & ")'>" & Net.WebUtility.HtmlEncode(Me.Text) & "</text>" &
            "</g>"
     End Function
 

@@ -382,7 +382,7 @@ Public Class PolyVertice
         If Fechada Then
             rs &= "Z"
         End If
-        Return rs & "' id='" & Id & "' style='" & Estilo & "' class='" & ClassName & "'/>"
+        Return rs & "' id='" & Net.WebUtility.HtmlEncode(Id) & "' style='" & Net.WebUtility.HtmlEncode(Estilo) & "' class='" & Net.WebUtility.HtmlEncode(ClassName) & "'/>"
     End Function
 
     Public Property ClassName As String Implements DesenhaSvg.ClassName

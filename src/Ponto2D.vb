@@ -191,7 +191,7 @@ Public Structure Ponto2D
     ''' gets a negative cy.
     ''' </summary>
     Public Function Svg(start As Ponto2D) As String Implements DesenhaSvg.Svg
-        Return "<circle cx='" & (Me.X - start.X) & "' cy='" & (start.Y - Me.Y) & "' r='1' id='" & Id & "' style='" & Estilo & "' class='" & ClassName & "'/>"
+        Return "<circle cx='" & (Me.X - start.X) & "' cy='" & (start.Y - Me.Y) & "' r='1' id='" & Net.WebUtility.HtmlEncode(Id) & "' style='" & Net.WebUtility.HtmlEncode(Estilo) & "' class='" & Net.WebUtility.HtmlEncode(ClassName) & "'/>"
     End Function
 
     Public Property ClassName As String Implements DesenhaSvg.ClassName

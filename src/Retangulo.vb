@@ -43,7 +43,7 @@ Public Class Retangulo
     Public Function Svg(start As Ponto2D) As String Implements DesenhaSvg.Svg
         ' In SVG the top edge is the largest model y, negated relative to start. Width and height
         ' are absolute, so corner order does not matter.
-        Return "<rect x='" & Math.Min(P1.X, P2.X) - start.X & "' y='" & start.Y - Math.Max(P1.Y, P2.Y) & "' width='" & Math.Abs(P1.X - P2.X) & "' height='" & Math.Abs(P1.Y - P2.Y) & "' id='" & Id & "' style='" & Estilo & "' class='" & ClassName & "'/>"
+        Return "<rect x='" & Math.Min(P1.X, P2.X) - start.X & "' y='" & start.Y - Math.Max(P1.Y, P2.Y) & "' width='" & Math.Abs(P1.X - P2.X) & "' height='" & Math.Abs(P1.Y - P2.Y) & "' id='" & Net.WebUtility.HtmlEncode(Id) & "' style='" & Net.WebUtility.HtmlEncode(Estilo) & "' class='" & Net.WebUtility.HtmlEncode(ClassName) & "'/>"
     End Function
 
     Private _ClassName As String

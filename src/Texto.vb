@@ -27,7 +27,7 @@ Public Class Texto
     ''' 5) and start (2, 20) give x = 8, y = 15.
     ''' </summary>
     Public Function Svg(start as ponto2d) as string Implements DesenhaSvg.Svg
-		Return "<text x='" & Ponto.X-Start.X & "' y='" & Start.Y-Ponto.y & "' id='" & Id & "' style='" & Estilo & "' class='" & ClassName & "' >" & Txt & "</text>"
+		Return "<text x='" & Ponto.X-Start.X & "' y='" & Start.Y-Ponto.y & "' id='" & Net.WebUtility.HtmlEncode(Id) & "' style='" & Net.WebUtility.HtmlEncode(Estilo) & "' class='" & Net.WebUtility.HtmlEncode(ClassName) & "' >" & Net.WebUtility.HtmlEncode(Txt) & "</text>"
 	End Function	
     Private _Estilo As String
     Public Property Estilo As String Implements DesenhaSvg.Estilo

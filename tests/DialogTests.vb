@@ -224,13 +224,13 @@ Public Class DialogTests
     End Sub
 
     <Fact>
-    Sub PreviewPageDrawsATextHoldingAnAmpersand()
-        Dim texto As New Texto With {.Ponto = New Ponto2D(1, 1), .Txt = "Área & Volume", .Id = "t"}
+    Sub PreviewPageDrawsATextHoldingMarkupCharacters()
+        Dim texto As New Texto With {.Ponto = New Ponto2D(1, 1), .Txt = "Área & Volume <m3>", .Id = "t", .Estilo = "font-family:'DejaVu Sans'"}
         Dim pagina = Path.Combine(Path.GetTempPath(), "htmlsvg.html")
-        File.WriteAllText(pagina, My.Resources.htmlsvg.Replace("</body>", "<script>document.title = updateItem('t', """ & texto.Svg(New Ponto2D(0, 0)) &
-                          """) + '|' + document.getElementById('t').textContent + '|' + (document.getElementById('t').getBBox().width > 0);</script></body>"))
+        File.WriteAllText(pagina, My.Resources.htmlsvg.Replace("</body>", "<script>var t; document.title = updateItem('t', """ & texto.Svg(New Ponto2D(0, 0)) &
+                          """) + '|' + (t = document.getElementById('t')).textContent + '|' + t.getAttribute('style') + '|' + (t.getBBox().width > 0);</script></body>"))
         Dim chromium = Process.Start(New ProcessStartInfo("chromium", "--headless --no-sandbox --disable-gpu --dump-dom file://" & pagina) With {.UseShellExecute = False, .RedirectStandardOutput = True, .RedirectStandardError = True})
-        Assert.Contains("<title>true|Área &amp; Volume|true</title>", chromium.StandardOutput.ReadToEnd())
+        Assert.Contains("<title>true|Área &amp; Volume &lt;m3&gt;|font-family:'DejaVu Sans'|true</title>", chromium.StandardOutput.ReadToEnd())
     End Sub
 
     <Fact>
