@@ -12,7 +12,9 @@ Public Class ControlCompartilhar
         ' This call is required by the designer.
         InitializeComponent()
         ' Scales the icon to the button size.
-        btGalrivio.Image = New Bitmap(My.Resources.cyretia.ToBitmap, btGalrivio.Size)
+        Using icone = My.Resources.cyretia.ToBitmap
+            btGalrivio.Image = New Bitmap(icone, btGalrivio.Size)
+        End Using
 
     End Sub
 
@@ -49,15 +51,15 @@ Public Class ControlCompartilhar
     End Function
 
     Private Sub btFace_Click() Handles btFace.Click
-        Help.ShowHelp(Nothing, "http://www.facebook.com/sharer/sharer.php?u=" & Url)
+        Help.ShowHelp(Nothing, "http://www.facebook.com/sharer/sharer.php?u=" & Uri.EscapeDataString(Url))
     End Sub
 
     Private Sub btTwitter_Click() Handles btTwitter.Click
-        Help.ShowHelp(Nothing, "http://twitter.com/intent/tweet/?text=" & getDesc() & "&url=" & Url & "&via=example_user")
+        Help.ShowHelp(Nothing, "http://twitter.com/intent/tweet/?text=" & Uri.EscapeDataString(getDesc()) & "&url=" & Uri.EscapeDataString(Url) & "&via=example_user")
     End Sub
 
     Private Sub btLinkedin_Click() Handles btLinkedin.Click
-        Help.ShowHelp(Nothing, "http://www.linkedin.com/shareArticle?mini=true&url=" & Url & "&title=" & getDesc() & "&summary=" & getDesc() & "&source=" & Url)
+        Help.ShowHelp(Nothing, "http://www.linkedin.com/shareArticle?mini=true&url=" & Uri.EscapeDataString(Url) & "&title=" & Uri.EscapeDataString(getDesc()) & "&summary=" & Uri.EscapeDataString(getDesc()) & "&source=" & Uri.EscapeDataString(Url))
     End Sub
 
     Private Sub ControlCompartilhar_Load() Handles MyBase.Load

@@ -62,6 +62,7 @@ Public Class DataGridView2
             centerFormat.Alignment = StringAlignment.Far
             centerFormat.LineAlignment = StringAlignment.Center
             e.Graphics.DrawString(indexString, e.CellStyle.Font, SystemBrushes.ControlText, e.CellBounds, centerFormat)
+            centerFormat.Dispose()
         End If
 
         If e.RowIndex <> -1 And e.ColumnIndex <> -1 Then
@@ -72,7 +73,7 @@ Public Class DataGridView2
                 If r.Frozen Then lastFrozenRow = r
             Next
             If Me.Rows(e.RowIndex).Frozen And Me.Rows(e.RowIndex) Is lastFrozenRow Then
-                e.Graphics.DrawLine(New Pen(Color.Black, 1), e.CellBounds.Left, e.CellBounds.Bottom - 1, e.CellBounds.Right, e.CellBounds.Bottom - 1)
+                e.Graphics.DrawLine(Pens.Black, e.CellBounds.Left, e.CellBounds.Bottom - 1, e.CellBounds.Right, e.CellBounds.Bottom - 1)
             End If
 
             Dim lastFrozenColumn As DataGridViewColumn = Nothing
@@ -82,7 +83,7 @@ Public Class DataGridView2
                 If c.Frozen Then lastFrozenColumn = c
             Next
             If Me.Columns(e.ColumnIndex).Frozen And Me.Columns(e.ColumnIndex) Is lastFrozenColumn Then
-                e.Graphics.DrawLine(New Pen(Color.Black, 1), e.CellBounds.Right - 1, e.CellBounds.Top, e.CellBounds.Right - 1, e.CellBounds.Bottom)
+                e.Graphics.DrawLine(Pens.Black, e.CellBounds.Right - 1, e.CellBounds.Top, e.CellBounds.Right - 1, e.CellBounds.Bottom)
             End If
         End If
 

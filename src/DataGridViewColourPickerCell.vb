@@ -36,7 +36,9 @@ Public Class DataGridViewColourPickerCell
         Dim r As New Rectangle(cellBounds.X + 3, cellBounds.Y + 3, cellBounds.Height - 8, cellBounds.Height - 8)
 
         ' Paint the rectangle with the selected colour.
-        graphics.FillRectangle(New SolidBrush(CType(value, Color)), r)
+        Using pincel As New SolidBrush(CType(value, Color))
+            graphics.FillRectangle(pincel, r)
+        End Using
 
         ' Draw a border around it.
         graphics.DrawRectangle(Pens.Black, r)

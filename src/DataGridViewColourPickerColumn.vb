@@ -37,11 +37,15 @@ Public Class ColorPicker
         ' 16, that gives a 14 px swatch and text at x = 20.
         Dim r As New Rectangle(e.Bounds.X, e.Bounds.Y, Me.ItemHeight - 2, Me.ItemHeight - 2)
         ' Paint the rectangle with the selected colour.
-        e.Graphics.FillRectangle(New SolidBrush(cur), r)
+        Using pincel As New SolidBrush(cur)
+            e.Graphics.FillRectangle(pincel, r)
+        End Using
 
         ' Draw a border around it.
         e.Graphics.DrawRectangle(Pens.Black, r)
-        e.Graphics.DrawString(cur.Name, e.Font, New SolidBrush(Me.ForeColor), New Rectangle(Me.ItemHeight + 4, e.Bounds.Top, e.Bounds.Width - Me.ItemHeight, Me.ItemHeight))
+        Using pincel As New SolidBrush(Me.ForeColor)
+            e.Graphics.DrawString(cur.Name, e.Font, pincel, New Rectangle(Me.ItemHeight + 4, e.Bounds.Top, e.Bounds.Width - Me.ItemHeight, Me.ItemHeight))
+        End Using
 
         MyBase.OnDrawItem(e)
     End Sub

@@ -287,6 +287,8 @@ Public Class FormOrdenaCols
         Dim n As XmlNode = CType(dtTemplates.Rows(e.RowIndex).Tag, XmlNode)
         If n IsNot Nothing Then
             n.GetAttribute("id").Value = CStr(dtTemplates(e.ColumnIndex, e.RowIndex).Value)
+            ' The template being edited is the current one, and keeps that mark under its new id.
+            If dtTemplates.CurrentRow IsNot Nothing AndAlso dtTemplates.CurrentRow.Index = e.RowIndex Then _nodeTemplatesClone.GetAttribute("current").Value = n.GetAttribute("id").Value
         End If
     End Sub
 

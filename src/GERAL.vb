@@ -671,13 +671,14 @@ Public Module GERAL
     End Sub
 
     Public Function FireWallIsOpen() As Boolean
-        Dim client = New System.Net.Sockets.TcpClient()
-        Try
-            client.Connect("www.example.com", 80)
-            Return True
-        Catch
-            Return False
-        End Try
+        Using client = New System.Net.Sockets.TcpClient()
+            Try
+                client.Connect("www.example.com", 80)
+                Return True
+            Catch
+                Return False
+            End Try
+        End Using
     End Function
 
     ''' <summary>
@@ -855,7 +856,7 @@ Public Module GERAL
                 Dim dt As Date = Now
                 Dim ms As Integer = dt.Millisecond
                 Using (New MyCultureOverride("en"))
-                    sw.WriteLine(dt.ToString & "." & ms & If(ms < 10, "00", If(ms < 100, "0", "")) & vbTab & S)
+                    sw.WriteLine(dt.ToString & "." & If(ms < 10, "00", If(ms < 100, "0", "")) & ms & vbTab & S)
                 End Using
             End Using
         Catch

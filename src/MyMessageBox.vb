@@ -161,7 +161,7 @@ Public NotInheritable Class MyMessageBox
 			Select Case Icone
 				Case MessageBoxIcon.Error, MessageBoxIcon.Stop
 					Me.Img.Image = My.Resources._error
-					_beep = 30
+					_beep = MessageBoxIcon.Error
                 Case MessageBoxIcon.Exclamation
                     Me.Img.Image = My.Resources.exclamation
                     _beep = 0
@@ -244,16 +244,18 @@ Public NotInheritable Class MyMessageBox
            ByVal estilo As MessageBoxButtons, ByVal help As String, _
            ByVal topico As String, ByVal Check As CheckState) As System.Windows.Forms.DialogResult
         ' Unlike Show, this has no Try fallback, so exceptions reach the caller.
-        With New MyMessageBox(lang, True)
-            .Titulo = Titulo
-            .Icone = icone
-            .Estilo = estilo
-            .HelpFile = help
-            .Topico = topico
-            .Message = html
-            .CheckState = Check
-            Return .ShowDialog()
-        End With
+        Using MyMsg As New MyMessageBox(lang, True)
+            With MyMsg
+                .Titulo = Titulo
+                .Icone = icone
+                .Estilo = estilo
+                .HelpFile = help
+                .Topico = topico
+                .Message = html
+                .CheckState = Check
+                Return .ShowDialog()
+            End With
+        End Using
     End Function
 
 	Private Sub btAjuda_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btAjuda.Click
@@ -298,7 +300,7 @@ Public NotInheritable Class MyMessageBox
     Private Sub MyMessageBox_KeyDown(sender As Object, e As KeyEventArgs) Handles Me.KeyDown
         If e.KeyCode = Keys.Enter Then
             Select Case Estilo
-                Case Windows.Forms.MessageBoxButtons.OKCancel
+                Case Windows.Forms.MessageBoxButtons.OKCancel, Windows.Forms.MessageBoxButtons.OK
                     Me.bt_OK.PerformClick()
                 Case Windows.Forms.DialogResult.No
                     Me.bt_Sim.PerformClick()

@@ -269,8 +269,14 @@ Public NotInheritable Class RefEditor
                 ' hemisphere.
                 Dim x As Single = CSng(((Fuso - 1) * 6) * q)
                 Dim y As Single = If(Hemisferio = Hemisferio.Sul, h / 2, 0)
-                g.DrawRectangle(New Pen(Color.Yellow, 2), New Rectangle(CInt(x), CInt(y), CInt(6 * q), CInt((h / 2) - 2)))
+                Using caneta As New Pen(Color.Yellow, 2)
+                    g.DrawRectangle(caneta, New Rectangle(CInt(x), CInt(y), CInt(6 * q), CInt((h / 2) - 2)))
+                End Using
+                g.Dispose()
+                ' Each redraw loads a fresh map, so the one it replaces is released.
+                Dim anterior = PictureBox1.Image
                 PictureBox1.Image = bm
+                If anterior IsNot Nothing Then anterior.Dispose()
             Catch
                 MsgBox(Err.Description)
             End Try

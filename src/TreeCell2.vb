@@ -359,6 +359,10 @@ Public Class TreeCell2
     End Sub
     Protected Overrides Sub OnMouseDoubleClick(e As DataGridViewCellMouseEventArgs)
         MyBase.OnMouseDoubleClick(e)
+        ' A double click on the expander was already a click there, which toggled the node.
+        Dim w = My.Resources.nodemais.Width
+        Dim st = StartGraph()
+        If e.X >= st - w / 2 And e.X <= st + 1.5 * w And Nodes.Count > 0 Then Exit Sub
         If e.Button = MouseButtons.Left Then
             If isExpanded Then Collapse(True) Else Expand()
         End If
@@ -405,18 +409,20 @@ Public Class TreeCell2
 
             ' Only the text area gets the selection colour. The tree graphics stay on
             ' BackColor, and the base paint skips the background that was filled here.
-            If Selected Then
-                graphics.FillRectangle(New SolidBrush(cellStyle.SelectionBackColor), New Rectangle(x + cellBounds.X, cellBounds.Y, cellBounds.Width - x, cellBounds.Height))
-                graphics.FillRectangle(New SolidBrush(cellStyle.BackColor), New Rectangle(cellBounds.X, cellBounds.Y, x, cellBounds.Height))
-            Else
-                graphics.FillRectangle(New SolidBrush(cellStyle.BackColor), cellBounds)
-            End If
+            Using selecao As New SolidBrush(cellStyle.SelectionBackColor), fundo As New SolidBrush(cellStyle.BackColor)
+                If Selected Then
+                    graphics.FillRectangle(selecao, New Rectangle(x + cellBounds.X, cellBounds.Y, cellBounds.Width - x, cellBounds.Height))
+                    graphics.FillRectangle(fundo, New Rectangle(cellBounds.X, cellBounds.Y, x, cellBounds.Height))
+                Else
+                    graphics.FillRectangle(fundo, cellBounds)
+                End If
+            End Using
             MyBase.Paint(graphics, clipBounds, cellBounds, rowIndex, cellState, value, formattedValue, errorText,
                          cellStyle, advancedBorderStyle, (paintParts And Not DataGridViewPaintParts.Background))
 
             Dim p = Me
             Dim pt = cellBounds.Location
-            Dim pn As Pen = New Pen(Brushes.Blue)
+            Dim pn As Pen = Pens.Blue
             Dim mc As Integer = CInt(cellBounds.Height / 2)
             ' Walks from this node up through its ancestors. Each ancestor that is not the
             ' last of its siblings draws a full-height vertical line through this row. This

@@ -288,7 +288,8 @@ Public Class TreeGridView
                         End If
                     End Try
 
-                    Exit For
+                    ' The rows after the target are still walked, so they are deselected too.
+                    Continue For
                 End If
             Next
         End Set
