@@ -161,6 +161,7 @@ Public NotInheritable Class MyMessageBox
 			Select Case Icone
 				Case MessageBoxIcon.Error, MessageBoxIcon.Stop
 					Me.Img.Image = My.Resources._error
+					' The icon's value, 16, is also MessageBeep's code for the error sound.
 					_beep = MessageBoxIcon.Error
                 Case MessageBoxIcon.Exclamation
                     Me.Img.Image = My.Resources.exclamation

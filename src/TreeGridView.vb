@@ -287,9 +287,6 @@ Public Class TreeGridView
                                                End Sub
                         End If
                     End Try
-
-                    ' The rows after the target are still walked, so they are deselected too.
-                    Continue For
                 End If
             Next
         End Set
