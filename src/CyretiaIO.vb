@@ -23,31 +23,27 @@ Public NotInheritable Class CyretiaIO
         ' host process id and channel, joined by Separator. With fewer than three parts the
         ' indexing throws.
         Dim partes As String() = Command().Split(CChar(Separator))
-        Dim clientId As Integer = Process.GetCurrentProcess().Id
-        Dim serverId As String = partes(1)
-        Dim canal As String = CStr(partes(2))
+        Dim clientId As Integer = CInt(partes(1))
+        Dim serverId As Integer = Process.GetCurrentProcess().Id
+        Dim canal As String = partes(2)
 
-        ' The local names are the reverse of the constructor's parameters. partes(1), the
-        ' host's process id, ends up in _clientId, and this process's id ends up in _serverId.
-        Return New CyretiaIO(CyretiaIOMode.Server, CInt(serverId), clientId, "", canal)
+        Return New CyretiaIO(CyretiaIOMode.Server, clientId, serverId, "", canal)
 
     End Function
 
     Public Overrides Function ToString() As String
 
-        Dim mode As CyretiaIOMode = _mode
-        Dim remoteId As Integer = If(mode = CyretiaIOMode.Client, _serverId, _clientId)
+        Dim remoteId As Integer = If(_mode = CyretiaIOMode.Client, _serverId, _clientId)
 
 
         ' GetProcessById throws if that process has already exited.
-        Return [_mode].ToString() & " " & Process.GetProcessById(remoteId).ProcessName & " " & CStr(remoteId)
+        Return _mode.ToString() & " " & Process.GetProcessById(remoteId).ProcessName & " " & CStr(remoteId)
 
     End Function
 
     Public Sub Send(ParamArray dados As Object())
 
-        Dim mode As CyretiaIOMode = _mode
-        Dim destino As String = If(mode = CyretiaIOMode.Client, _server, _client)
+        Dim destino As String = If(_mode = CyretiaIOMode.Client, _server, _client)
 
         ' Waits until the peer has read and deleted the previous message, so each direction
         ' holds at most one pending message. If the peer is gone, returns without sending.
@@ -81,8 +77,7 @@ Public NotInheritable Class CyretiaIO
 
     Public Function IsDisconect() As Boolean
 
-        Dim mode As CyretiaIOMode = _mode
-        Dim remoteId As Integer = If(mode = CyretiaIOMode.Client, _serverId, _clientId)
+        Dim remoteId As Integer = If(_mode = CyretiaIOMode.Client, _serverId, _clientId)
 
         ' An id of 0 means there is no peer process yet, which counts as still connected.
         If remoteId = 0 Then Return False
@@ -163,7 +158,7 @@ Public NotInheritable Class CyretiaIO
     ''' </summary>
     Private Sub GetMessage()
 
-        Dim key As String = If([_mode] = CyretiaIOMode.Client, _client, _server)
+        Dim key As String = If(_mode = CyretiaIOMode.Client, _client, _server)
 
         ' The synthetic disconnect message carries a tick field, so it still yields
         ' Disconected once GetFirstMessage drops part 0.
@@ -224,10 +219,7 @@ Public NotInheritable Class CyretiaIO
             lista.Remove(recebe)
 
 
-            Dim partesString As String() = recebe.Split(CChar(Separator))
-            Dim lp As String() = Array.ConvertAll(partesString, Function(a) a.Trim)
-            Dim partes As New List(Of String)
-            partes.AddRange(lp)
+            Dim partes As New List(Of String)(Array.ConvertAll(recebe.Split(CChar(Separator)), Function(a) a.Trim))
             ' Drops the tick stamp, so callers get only the payload fields, each trimmed.
             partes.RemoveAt(0)
 
@@ -269,9 +261,7 @@ Public NotInheritable Class CyretiaIO
         Send(dados)
         ' With forceSair, the first non-empty message ends the wait. DoLooping then calls
         ' Desconectar, which kills the process held in _serverId.
-        Dim rec As String() = DoLooping({}, True, Nothing)
-
-        Return rec
+        Return DoLooping({}, True, Nothing)
 
 
     End Function
@@ -280,10 +270,6 @@ Public NotInheritable Class CyretiaIO
 
         Try
             _isLooping = True
-
-
-            Dim mode As CyretiaIOMode = _mode
-            Dim key As String = If(mode = CyretiaIOMode.Client, _client, _server)
 
 
             Dim recebe As String()
