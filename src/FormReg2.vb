@@ -75,7 +75,7 @@ Friend NotInheritable Class FormReg2
         End If
     End Sub
 
-    Private Sub LicenceManager_KeyDown(sender As Object, e As KeyEventArgs) Handles Me.KeyDown
+    Private Sub FormReg2_KeyDown(sender As Object, e As KeyEventArgs) Handles Me.KeyDown
         If e.KeyCode = Keys.F1 Then OkCancelHelp1.btAjuda.PerformClick()
     End Sub
 

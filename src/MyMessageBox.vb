@@ -289,7 +289,7 @@ Public NotInheritable Class MyMessageBox
         _ht(Me.Message) = If(btNaoMostrar.Checked, Utils5.CheckState.Sim, Utils5.CheckState.Nao)
     End Sub
 
-    Private Sub PictureBox1_DoubleClick(sender As Object, e As EventArgs) Handles Img.DoubleClick
+    Private Sub Img_DoubleClick(sender As Object, e As EventArgs) Handles Img.DoubleClick
         Dim frm As New TetrisGame
         frm.ShowDialog()
     End Sub

@@ -301,7 +301,7 @@ Public NotInheritable Class RefEditor
         txt_coords.Text = ll.Lat.ToString("N5") + ", " + ll.Lng.ToString("N5")
     End Sub
 
-    Private Sub WebBrowser1_mapMarkerChanged() Handles GMC.mapMarkerChanged
+    Private Sub GMC_mapMarkerChanged() Handles GMC.mapMarkerChanged
         If _opMapaGoogle Then SetLatLng(GMC.MarkerLocation)
     End Sub
 
@@ -309,7 +309,7 @@ Public NotInheritable Class RefEditor
         SetLatLng(pbCoordsToLatLon(e.X, e.Y))
     End Sub
 
-    Private Sub WebBrowser1_MouseMove() Handles GMC.mapMouseMove
+    Private Sub GMC_mapMouseMove() Handles GMC.mapMouseMove
         If _opMapaGoogle Then txt_coords.Text = GMC.MouseCoords.Lat.ToString("N5") + ", " + GMC.MouseCoords.Lng.ToString("N5")
     End Sub
 

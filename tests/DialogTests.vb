@@ -33,7 +33,7 @@ Public Class DialogTests
                                        g.Close()
                                    End Sub)
         Using m As New MyMessageBox("pt-BR")
-            Invoca(m, "PictureBox1_DoubleClick", m.Img, EventArgs.Empty)
+            Invoca(m, "Img_DoubleClick", m.Img, EventArgs.Empty)
         End Using
         Assert.NotNull(jogo)
     End Sub
