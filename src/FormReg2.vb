@@ -101,8 +101,8 @@ Friend NotInheritable Class FormReg2
     '<cyretiapipeserver:*****>
     Friend Function GetServerMessage(html As String) As String()
         Try
-            Dim error01 As String = "<!--cyretiapipeserver:"
-            Dim i As Integer = html.IndexOf(error01)
+            Dim marcador As String = "<!--cyretiapipeserver:"
+            Dim i As Integer = html.IndexOf(marcador)
             If i < 0 Then
                 Return {"noMessage"}
             Else
@@ -114,7 +114,7 @@ Friend NotInheritable Class FormReg2
                     ' The +1 turns the 0-based index into Mid's 1-based start. For
                     ' "<!--cyretiapipeserver:AB-->", i becomes 23 and j is 24, so Mid(html, 23, 2)
                     ' gives "AB".
-                    i += error01.Length + 1
+                    i += marcador.Length + 1
                     Return {CyretiaIO.Ok, Mid(html, i, j - i + 1)}
                 End If
             End If
@@ -129,9 +129,7 @@ Friend NotInheritable Class FormReg2
     End Function
 
     Private Async Sub ProcessaHtml()
-        Dim html = Await webView.ExecuteScriptAsync("document.documentElement.outerHTML;")
-        Dim value = html
-        value = Regex.Unescape(value)
+        Dim value = Regex.Unescape(Await webView.ExecuteScriptAsync("document.documentElement.outerHTML;"))
         ' ExecuteScriptAsync returns a JSON string literal, so it is unescaped and then stripped
         ' of its surrounding quotes.
         value = value.Remove(0, 1)
