@@ -93,8 +93,8 @@ Public NotInheritable Class LatLon
         ElseIf map = MapOrigin.Bing Then
             ' ±85.05112878° is the Web Mercator limit where the projected world becomes
             ' square.
-            Dim latitude As Double = Clip(Me.Lat, -85.05112878, 85.05112878)
-            Dim longitude As Double = Clip(Me.Lng, -180, 180)
+            Dim latitude As Double = Clip(Me.Lat, MinLatitude, MaxLatitude)
+            Dim longitude As Double = Clip(Me.Lng, MinLongitude, MaxLongitude)
 
             Dim x = (longitude + 180) / 360
             Dim sinLatitude As Double = Math.Sin(latitude * Math.PI / 180)

@@ -40,7 +40,7 @@ Public NotInheritable Class UTM
         End Get
         Set(value As Double)
             ' Values outside this range are ignored without error.
-            If value <= 85.05112878 And value >= -85.05112878 Then
+            If value <= MaxLatitude And value >= MinLatitude Then
                 ' The longitude is read in the old hemisphere, then the new one is set on
                 ' RefEditor before converting.
                 Dim lngAtual As Double = Lng
@@ -61,7 +61,7 @@ Public NotInheritable Class UTM
             Return toLatLon().Lng
         End Get
         Set(value As Double)
-            If value <= 180 And value >= -180 Then
+            If value <= MaxLongitude And value >= MinLongitude Then
                 ' Example: Lng -46 gives 1 + Floor(134 / 6) = 23.
                 RefEditor.Fuso = CInt(1 + Math.Floor((value + 180) / 6))
                 _pt = New LatLon(Lat, value).UTM
