@@ -498,7 +498,7 @@ Public Class Curva2D
                 Case Else
                     'espiral
                     'achar o ponto mais proximo:
-                    Dim dist1, dist2, distm, Pm As Double
+                    Dim dist1, dist2, Pm As Double
                     ' Narrows an interval of spiral lengths toward pt, moving whichever end is
                     ' farther than the middle. When the middle is nearest, both ends close in on
                     ' it.
@@ -621,7 +621,7 @@ Public Class Curva2D
     ''' NotImplementedException.
     ''' </summary>
     Function CalcCruzaExtend(c2 As Curva2D) As Ponto2D()
-        Dim aa As New PolyVertice
+        Dim pts As New PolyVertice
 
         'reduzindo as coordenadas de forma que as incognitas nao tenham valores muito altos
         'teorema para matrizes: f(M*r)= f(M)*f(r). para um sistema f(matriz especial escalada)=escala*c
@@ -663,10 +663,10 @@ Public Class Curva2D
                                 'reta vertical: x = x1
                                 If Equal(dy2, 0.0, PRECISAO) Then
                                     'coincidindo y
-                                    aa.Add(New Ponto2D(Me.Final.X, c2.Final.Y))
+                                    pts.Add(New Ponto2D(Me.Final.X, c2.Final.Y))
                                 ElseIf Not Equal(dx2, 0.0, PRECISAO) Then
                                     ' Two vertical lines never cross at one point.
-                                    aa.Add(New Ponto2D(Me.Final.X, (dy2 / dx2 * (Me.Inicio.X - c2.Inicio.X) + c2.Inicio.Y)))
+                                    pts.Add(New Ponto2D(Me.Final.X, (dy2 / dx2 * (Me.Inicio.X - c2.Inicio.X) + c2.Inicio.Y)))
                                 End If
 
                             Else
@@ -675,7 +675,7 @@ Public Class Curva2D
                                     Dim y As Double = P2y + dy1 / dx1 * (x - P2x)
                                     x += deltaX
                                     y += deltaY
-                                    aa.Add(New Ponto2D(x, y))
+                                    pts.Add(New Ponto2D(x, y))
                                 End If
                             End If
                         End If
@@ -698,12 +698,12 @@ Public Class Curva2D
                             Dim t1 As Double
                             If Equal(delta, 0.0, PRECISAO) Then
                                 t1 = -b / (2 * a)
-                                aa.Add(New Ponto2D(Me.Inicio.X + t1 * dx, Me.Inicio.Y + t1 * dy))
+                                pts.Add(New Ponto2D(Me.Inicio.X + t1 * dx, Me.Inicio.Y + t1 * dy))
                             Else
                                 t1 = (-b + delta ^ 0.5) / (2 * a)
-                                aa.Add(New Ponto2D(Me.Inicio.X + t1 * dx, Me.Inicio.Y + t1 * dy))
+                                pts.Add(New Ponto2D(Me.Inicio.X + t1 * dx, Me.Inicio.Y + t1 * dy))
                                 t1 = (-b - delta ^ 0.5) / (2 * a)
-                                aa.Add(New Ponto2D(Me.Inicio.X + t1 * dx, Me.Inicio.Y + t1 * dy))
+                                pts.Add(New Ponto2D(Me.Inicio.X + t1 * dx, Me.Inicio.Y + t1 * dy))
                             End If
 
                         End If
@@ -729,8 +729,8 @@ Public Class Curva2D
                             Dim uy As Double = (c2.Centro.Y - Me.Centro.Y) / dij
                             Dim xCross As Double = Me.Centro.X + a * ux
                             Dim yCross As Double = Me.Centro.Y + a * uy
-                            aa.Add(New Ponto2D(xCross + h * uy, yCross - h * ux))
-                            aa.Add(New Ponto2D(xCross - h * uy, yCross + h * ux))
+                            pts.Add(New Ponto2D(xCross + h * uy, yCross - h * ux))
+                            pts.Add(New Ponto2D(xCross - h * uy, yCross + h * ux))
                         End If
                     Case Else
                         'tipo curva nao prevista
@@ -746,7 +746,7 @@ Public Class Curva2D
         End Select
 
 
-        Return aa.ToArray
+        Return pts.ToArray
 
     End Function
 

@@ -197,7 +197,7 @@ Public Class PolyVertice
         For i = 0 To Count - If(Fechada, 1, 2)
             Dim l2d = Curva(i)
             If l2d.isOver(pt) Then
-                Return CDbl(i) + l2d.GetParamAtPoint(pt)
+                Return i + l2d.GetParamAtPoint(pt)
             End If
         Next
         Return Double.NaN

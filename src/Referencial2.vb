@@ -233,7 +233,6 @@ Public NotInheritable Class Referencial2
     Private Function ArcLengthOfMeridian(phi As Double) As Double
         Dim alpha, beta, gamma, delta, epsilon As Double
         Dim n As Double
-        Dim result As Double
         'Precalculate n
         n = (SemiEixoMaior - SemiEixoMenor) / (SemiEixoMaior + SemiEixoMenor)
         'Precalculate alpha
@@ -247,8 +246,7 @@ Public NotInheritable Class Referencial2
         'Precalculate epsilon
         epsilon = (315.0 * Math.Pow(n, 4.0) / 512.0)
         'Now calculate the sum of the series and return
-        result = alpha * (phi + (beta * Math.Sin(2.0 * phi)) + (gamma * Math.Sin(4.0 * phi)) + (delta * Math.Sin(6.0 * phi)) + (epsilon * Math.Sin(8.0 * phi)))
-        Return result
+        Return alpha * (phi + (beta * Math.Sin(2.0 * phi)) + (gamma * Math.Sin(4.0 * phi)) + (delta * Math.Sin(6.0 * phi)) + (epsilon * Math.Sin(8.0 * phi)))
     End Function
 
     ''' <summary>
@@ -257,7 +255,6 @@ Public NotInheritable Class Referencial2
     Private Function FootpointLatitude(y As Double) As Double
         Dim y_, alpha_, beta_, gamma_, delta_, epsilon_ As Double
         Dim n As Double
-        Dim result As Double
         'Precalculate n (Eq. 10.18)
         n = (SemiEixoMaior - SemiEixoMenor) / (SemiEixoMaior + SemiEixoMenor)
         'Precalculate alpha (Eq. 10.22)
@@ -274,8 +271,7 @@ Public NotInheritable Class Referencial2
         'Precalculate epsilon_ (Eq. 10.22)
         epsilon_ = (1097.0 * Math.Pow(n, 4.0) / 512.0)
         'Now calculate the sum of the series (Eq. 10.21)
-        result = y_ + (beta_ * Math.Sin(2.0 * y_)) + (gamma_ * Math.Sin(4.0 * y_)) + (delta_ * Math.Sin(6.0 * y_)) + (epsilon_ * Math.Sin(8.0 * y_))
-        Return result
+        Return y_ + (beta_ * Math.Sin(2.0 * y_)) + (gamma_ * Math.Sin(4.0 * y_)) + (delta_ * Math.Sin(6.0 * y_)) + (epsilon_ * Math.Sin(8.0 * y_))
     End Function
 
     Public Function Geo2XTM(Latitude As Double, Longitude As Double, trans As XTM) As Ponto2D
@@ -328,13 +324,13 @@ Public NotInheritable Class Referencial2
     End Function
 
     Public Function XTM2Geo(east As Double, north As Double, trans As XTM) As LatLon
-        Dim eE = {500000, 400000, 200000}(trans)
+        Dim fEast = {500000, 400000, 200000}(trans)
         Dim fn = {10000000, 5000000, 5000000}(trans)
         Dim fe As Double = If(trans = XTM.UTM, 0.9996, 0.999995)
         Dim LongSide As Double = {6, 2, 1}(trans)
         Dim longDeg As Double
         Dim latDeg As Double
-        Dim eA As Double = east - eE
+        Dim eA As Double = east - fEast
         ' The hemisphere and zone come from RefEditor, not from the coordinates, so they must
         ' be set correctly before converting.
         Dim eN As Double = If(RefEditor.Hemisferio = Hemisferio.Sul, north - fn, north)
@@ -352,42 +348,42 @@ Public NotInheritable Class Referencial2
         Dim a As Double = (SemiEixoMaior ^ 2 - SemiEixoMenor ^ 2) / SemiEixoMenor ^ 2
 
         Dim nu2, ep2, nu, t, t2 As Double
-        Dim temp1 As Double = Math.Cos(footprintLatitude)
-        ep2 = a * temp1 ^ 2
+        Dim cosLat As Double = Math.Cos(footprintLatitude)
+        ep2 = a * cosLat ^ 2
         nu = (SemiEixoMaior ^ 2) / (SemiEixoMenor * Math.Sqrt(1 + ep2))
         nu2 = nu
         t = Math.Tan(footprintLatitude)
         t2 = t * t
-        Dim tmp As Double = t2 * t2
+        Dim t4 As Double = t2 * t2
 
         Dim x As Double
         Dim vii, viii, ix As Double
 
         ' nu2 is multiplied by nu before each following term, so vi..xiia use nu^1 through
         ' nu^8 in turn.
-        Dim vi As Double = 1.0 / (nu2 * temp1)
+        Dim vi As Double = 1.0 / (nu2 * cosLat)
         nu2 = nu2 * nu
         vii = t / (2.0 * nu2)
         nu2 = nu2 * nu
-        viii = 1.0 / (6.0 * nu2 * temp1)
+        viii = 1.0 / (6.0 * nu2 * cosLat)
         nu2 = nu2 * nu
         ix = t / (24.0 * nu2)
         nu2 = nu2 * nu
-        x = 1.0 / (120.0 * nu2 * temp1)
+        x = 1.0 / (120.0 * nu2 * cosLat)
         nu2 = nu2 * nu
         Dim xi As Double = t / (720.0 * nu2)
         nu2 = nu2 * nu
-        Dim xii As Double = 1.0 / (5040.0 * nu2 * temp1)
+        Dim xii As Double = 1.0 / (5040.0 * nu2 * cosLat)
         nu2 = nu2 * nu
         Dim xiia As Double = t / (40320.0 * nu2)
 
         Dim VI1180 As Double = (-1.0 - ep2)
         Dim VI1181 As Double = (-1.0 - 2.0 * t2 - ep2)
         Dim VI1182 As Double = 5.0 + 3.0 * t2 + 6.0 * ep2 - 6.0 * t2 * ep2 - 3.0 * (ep2 * ep2) - 9.0 * t2 * (ep2 * ep2)
-        Dim VI1183 As Double = 5.0 + 28.0 * t2 + 24.0 * tmp + 6.0 * ep2 + 8.0 * t2 * ep2
-        Dim VI1184 As Double = (-61.0 - 90.0 * t2 - 45.0 * tmp - 107.0 * ep2 + 162.0 * t2 * ep2)
-        Dim VI1185 As Double = (-61.0 - 662.0 * t2 - 1320.0 * tmp - 720.0 * (tmp * t2))
-        Dim VI1186 As Double = 1385.0 + 3633.0 * t2 + 4095.0 * tmp + 1575.0 * (tmp * t2)
+        Dim VI1183 As Double = 5.0 + 28.0 * t2 + 24.0 * t4 + 6.0 * ep2 + 8.0 * t2 * ep2
+        Dim VI1184 As Double = (-61.0 - 90.0 * t2 - 45.0 * t4 - 107.0 * ep2 + 162.0 * t2 * ep2)
+        Dim VI1185 As Double = (-61.0 - 662.0 * t2 - 1320.0 * t4 - 720.0 * (t4 * t2))
+        Dim VI1186 As Double = 1385.0 + 3633.0 * t2 + 4095.0 * t4 + 1575.0 * (t4 * t2)
 
         'Calculate latitude (Eq. 11.59)
         latDeg = RadToDeg(footprintLatitude + vii * VI1180 * (eA * eA) +

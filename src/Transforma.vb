@@ -110,9 +110,7 @@ Public NotInheritable Class Transforma
             ' -45°.
             Dim longRadMedioR As Double = (RefEditor.Fuso * 6 - 183) * g2r
             Dim latRadMedioRM As Double = If(latRad < 0, -1, 1) * (Math.Truncate(Math.Abs(LLref.Lat) / 8) * 8 + 4) * g2r
-            Dim RESULT As Double
-            RESULT = fe / Math.Pow((1 - Math.Pow(Math.Cos(latRadMedioRM) * Math.Sin(longRadMedioR - longRad), 2)), 0.5)
-            Return RESULT
+            Return fe / Math.Pow((1 - Math.Pow(Math.Cos(latRadMedioRM) * Math.Sin(longRadMedioR - longRad), 2)), 0.5)
         End Get
     End Property
 

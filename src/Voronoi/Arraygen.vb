@@ -234,7 +234,7 @@ Public Class RBTree
 
         Dim right As RBTree = node.rbRight
         Dim containing As RBTree = Nothing
-        Dim blackSib As Boolean
+        Dim isRed As Boolean
         If (left Is Nothing) Then
             containing = right
         ElseIf (right Is Nothing) Then
@@ -256,9 +256,9 @@ Public Class RBTree
         End If
 
         If left IsNot Nothing And right IsNot Nothing Then
-            ' blackSib holds the color of the node that leaves its position. If it was red, black
+            ' isRed tells whether the node that leaves its position was red. If it was, black
             ' heights are unchanged and the method returns early.
-            blackSib = containing.rbRed
+            isRed = containing.rbRed
             containing.rbRed = node.rbRed
             containing.rbLeft = left
             left.rbParent = containing
@@ -277,12 +277,12 @@ Public Class RBTree
                 parent = containing
                 node = containing.rbRight
             End If
-        Else : blackSib = node.rbRed
+        Else : isRed = node.rbRed
             node = containing
         End If
 
         If node IsNot Nothing Then node.rbParent = parent
-        If blackSib Then Return
+        If isRed Then Return
         '    // the child must be red
         '    // fix all the invariants: black count and no red-red parentage
         If node IsNot Nothing AndAlso node.rbRed Then
