@@ -214,9 +214,9 @@ Public Module GERAL
     End Function
 
     Public Sub Swap(ByRef a As Object, ByRef b As Object)
-        Dim aaa As Object = a
+        Dim temp As Object = a
         a = b
-        b = aaa
+        b = temp
     End Sub
 
     Public Sub ProcessEscape(lang As String, currHnwd As IntPtr)
@@ -393,11 +393,11 @@ Public Module GERAL
         Dim BrowsableAttribute As BrowsableAttribute =
                          CType(descriptor.Attributes(GetType(BrowsableAttribute)), BrowsableAttribute)
 
-        Dim isReadOnly As FieldInfo =
+        Dim browsable As FieldInfo =
                         BrowsableAttribute.[GetType]().GetField("browsable",
                         BindingFlags.Instance Or BindingFlags.NonPublic)
 
-        isReadOnly.SetValue(BrowsableAttribute, valor)
+        browsable.SetValue(BrowsableAttribute, valor)
     End Sub
 
     ''' <summary>

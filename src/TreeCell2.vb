@@ -75,7 +75,7 @@ Public Class TreeCell2
             Return CStr(Value)
         End Get
         Set(value As String)
-            Me.Value = CType(value, Object)
+            Me.Value = value
         End Set
     End Property
 

@@ -25,8 +25,7 @@ Public Structure galrivioObjectId
     Public Function isNull() As Boolean
         Try
             ' An id without a late-bound IsNull member throws, and is then treated as null.
-            Dim bob = (Me.id Is Nothing OrElse Me.id.IsNull)
-            Return bob
+            Return (Me.id Is Nothing OrElse Me.id.IsNull)
         Catch
             Return True
         End Try

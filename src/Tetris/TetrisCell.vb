@@ -81,7 +81,6 @@ Namespace Tetris
         ''' Clearing first reapplies colour and border even if the cell was already highlighted.
         ''' </summary>
         Public Overrides Sub Refresh()
-            Dim hlit As Boolean = Me.Highlighted
             Me.Highlighted = False
             If Not Me.IsEmpty Then Me.Highlighted = True
         End Sub
