@@ -101,9 +101,9 @@ Public Class DataGridView2
     Private Sub SetValue(c As DataGridViewCell, valor As Object)
         If c.ReadOnly Then Exit Sub
 
-        Dim cell3 = TryCast(c, DatagridviewSelObjComboBoxCell)
-        If cell3 IsNot Nothing Then
-            valor = cell3.GetValueByDisplayName(valor)
+        Dim objCell = TryCast(c, DatagridviewSelObjComboBoxCell)
+        If objCell IsNot Nothing Then
+            valor = objCell.GetValueByDisplayName(valor)
         End If
 
         Dim cbCell = TryCast(c, DataGridViewCheckBoxCell)

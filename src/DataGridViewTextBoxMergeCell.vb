@@ -131,12 +131,10 @@ Public Class DataGridViewTextBoxMergeCell
     End Property
 
     Private  Function SingleHorizontalBorderAdded() As Boolean
-		Dim added As Boolean=False
-        Return added
+        Return False
     End Function
     Private Function SingleVerticalBorderAdded() As Boolean
-		Dim added As Boolean=False
-		Return added
+		Return False
 	End Function
     Protected Sub SetReadOnly(v as Boolean)
         MyBase.ReadOnly=v
@@ -354,9 +352,9 @@ Public Class DataGridViewTextBoxMergeCell
 		Dim lastSpannedCell As DataGridViewTextBoxMergeCell = _
                 CType(Me.DataGridView( _
                     colsByDisplayIndex(Me.DisplayIndex + Me.ColumnSpan - 1).Index, Me.RowIndex + Me.RowSpan - 1),  DataGridViewTextBoxMergeCell)
-            Dim r AS OBject = If(Not lastSpannedCell is Nothing ,lastSpannedCell.NativeBorderWidths(advancedBorderStyle),cellBounds)
+            Dim r As Rectangle = If(Not lastSpannedCell is Nothing ,lastSpannedCell.NativeBorderWidths(advancedBorderStyle),cellBounds)
 		Return New Rectangle(cellBounds.X, _
-               cellBounds.Y, R.Width, R.Height)
+               cellBounds.Y, r.Width, r.Height)
 		Catch
 			Return cellBounds
 		End Try
@@ -596,11 +594,10 @@ Public Class DataGridViewTextBoxMergeCell
     ''' again. It needs the cell to be in a grid.
     ''' </summary>
     Private Function getColsByDisplayIndex() As List(Of DataGridViewColumn)
-        Dim y As New List(Of DataGridViewColumn)
+        Dim colsInOrder As New List(Of DataGridViewColumn)
         For Each x As Object In Me.DataGridView.Columns
-            y.Add(x)
+            colsInOrder.Add(x)
         Next
-		Dim colsInOrder as List(Of DataGridViewColumn)=y
 		colsInOrder.Sort(Function(A, B) A.DisplayIndex.CompareTo(B.DisplayIndex))
 		Return colsInOrder
 	end Function

@@ -47,9 +47,6 @@ Public Class DatagridViewStationCell
             Return GetType(Double)
         End Get
     End Property
-    ''' <summary>
-    ''' note Paint
-    ''' </summary>
     Protected Overrides Sub Paint(graphics As Graphics, clipBounds As Rectangle, cellBounds As Rectangle, rowIndex As Integer, cellState As DataGridViewElementStates, value As Object, formattedValue As Object, errorText As String, cellStyle As DataGridViewCellStyle, advancedBorderStyle As DataGridViewAdvancedBorderStyle, paintParts As DataGridViewPaintParts)
         MyBase.Paint(graphics, clipBounds, cellBounds, rowIndex, cellState, value, formattedValue, errorText, cellStyle, advancedBorderStyle, paintParts)
         ' Draws the icon in the strip that CyretiaCel adds to the right padding, centred

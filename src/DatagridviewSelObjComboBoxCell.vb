@@ -103,8 +103,7 @@ Public Class DatagridviewSelObjComboBoxCell
     End Property
     Public Property DisplayMember As String
         Get
-            Dim x = _ListBox.DisplayMember
-            If x <> Nothing Then
+            If _ListBox.DisplayMember <> Nothing Then
                 DisplayMember = _ListBox.DisplayMember
             Else
 
@@ -307,8 +306,7 @@ Public Class DatagridviewSelObjComboBoxCell
                 Else
                     If MultiSelect Then
                         Dim l As New List(Of Object)
-                        Dim a1 = CType(value, IEnumerable)
-                        For Each rr In a1
+                        For Each rr In CType(value, IEnumerable)
                             If a.Contains(rr) Then l.Add(rr)
                         Next
                         MyBase.Value = If(l.Count > 0, l.ToArray, {a.First})

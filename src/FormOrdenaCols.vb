@@ -10,7 +10,7 @@ Public Class FormOrdenaCols
     ''' Stays False until Load finishes, so the grid events raised while rows are filled do not
     ''' reload the lists or rename template nodes.
     ''' </summary>
-    Private _processa As Object = False
+    Private _processa As Boolean = False
     Private Class NameParse
         Public Col As DataGridViewColumn
         Public Overrides Function ToString() As String
