@@ -93,8 +93,7 @@ Public NotInheritable Class RefEditor
             _listaRef.Add(Referencial2.WGS84)
             GERAL.LoadReferencesFromIniFileIfEmpty()
 
-            Dim galrivio2Key As RegistryKey = GERAL.Galrivio2Key()
-            Dim key As RegistryKey = galrivio2Key.CreateSubKey("REFERENCIAL")
+            Dim key As RegistryKey = GERAL.Galrivio2Key().CreateSubKey("REFERENCIAL")
 
             For Each name As String In key.GetValueNames()
                 Try
